@@ -227,7 +227,7 @@ Public Class ExportDat
                         Dim datum = Date.Now.Year & "-" & Date.Now.Month.ToString("D2") & "-" & Date.Now.Day.ToString("D2")
                         ' The xml folder must already exist under the current directory. Otherwise
                         ' Create throws and the Catch below records the failure.
-                        Using writer = XmlWriter.Create(Directory.GetCurrentDirectory & "\xml\" + vysl, xmlSettings)
+                        Using writer = XmlWriter.Create(Directory.GetCurrentDirectory & "/xml/" + vysl, xmlSettings)
                             writer.WriteStartDocument()
                             ' The namespace prefixes are declared on the root. Child elements
                             ' written with a prefix and Nothing as namespace resolve against these
@@ -332,10 +332,10 @@ Public Class ExportDat
                         ' The INI name is fixed per document type and rewritten for each file.
                         ' input_xml points at the file just written, and the import writes its
                         ' response into the response folder.
-                        Using outfile As New StreamWriter(Directory.GetCurrentDirectory & "\xml\prijemka.ini")
+                        Using outfile As New StreamWriter(Directory.GetCurrentDirectory & "/xml/prijemka.ini")
                             outfile.WriteLine("[XML]")
-                            outfile.WriteLine("input_xml=" & Directory.GetCurrentDirectory & "\xml\" + vysl)
-                            outfile.WriteLine("response_dir=" & Directory.GetCurrentDirectory & "\xml\response")
+                            outfile.WriteLine("input_xml=" & Directory.GetCurrentDirectory & "/xml/" + vysl)
+                            outfile.WriteLine("response_dir=" & Directory.GetCurrentDirectory & "/xml/response")
                             outfile.WriteLine("database=" + database)
                             outfile.WriteLine("check_duplicity=0")
                             outfile.WriteLine("action_after_processing=1")
@@ -371,15 +371,15 @@ Public Class ExportDat
                         End If
                         dejLog.SaveLog(logFile, "Odesílání do SW Pohoda.")
                         ' Arguments are /XML, then login, password and INI path, each quoted.
-                        Dim parameter = "/XML """ & LoginName & """ """ & LoginPass & """ """ & Directory.GetCurrentDirectory & "\xml\prijemka.ini"""
-                        Dim proces = Diagnostics.Process.Start(cesta & "\pohoda.exe", parameter)
+                        Dim parameter = "/XML """ & LoginName & """ """ & LoginPass & """ """ & Directory.GetCurrentDirectory & "/xml/prijemka.ini"""
+                        Dim proces = Diagnostics.Process.Start(cesta & "/pohoda.exe", parameter)
                         ' Blocks the worker until the import has finished. The response file
                         ' exists only afterwards.
                         proces.WaitForExit()
                         proces.Close()
                         ' KontrolaXml reads the import's response for this file. A non-empty
                         ' result is treated as an import error.
-                        Dim pohodaReportErr = New KontrolaXml().KontrolaXml(Directory.GetCurrentDirectory & "\xml\response\" + vysl)
+                        Dim pohodaReportErr = New KontrolaXml().KontrolaXml(Directory.GetCurrentDirectory & "/xml/response/" + vysl)
                         If pohodaReportErr <> "" Then
                             dejLog.SaveLogChyba(logFile, pohodaReportErr)
                             chtext = chtext + "Import příjemky neproběhl: " & pohodaReportErr
@@ -395,7 +395,7 @@ Public Class ExportDat
                     End Try
                     ' The INI is removed after each import, so the next file of the type writes a
                     ' fresh one.
-                    Kill(Directory.GetCurrentDirectory & "\xml\prijemka.ini")
+                    Kill(Directory.GetCurrentDirectory & "/xml/prijemka.ini")
                 End If
             Next
             dejLog.SaveLog(logFile, "Konec přenosu - příjemka.")
@@ -413,7 +413,7 @@ Public Class ExportDat
                     Try
                         Dim xmlSettings = New XmlWriterSettings() With {.Indent = True}
                         Dim datum = Date.Now.Year & "-" & Date.Now.Month.ToString("D2") & "-" & Date.Now.Day.ToString("D2")
-                        Using writer = XmlWriter.Create(Directory.GetCurrentDirectory & "\xml\" + vysl, xmlSettings)
+                        Using writer = XmlWriter.Create(Directory.GetCurrentDirectory & "/xml/" + vysl, xmlSettings)
                             writer.WriteStartDocument()
                             writer.WriteStartElement("dat", "dataPack", "http://www.stormware.cz/schema/version_2/data.xsd")
                             writer.WriteAttributeString("xmlns", "typ", Nothing, "http://www.stormware.cz/schema/version_2/type.xsd")
@@ -499,10 +499,10 @@ Public Class ExportDat
                             writer.Flush()
                         End Using
                         dejLog.SaveLog(logFile, "Vytvořen XML soubor.")
-                        Using outfile As New StreamWriter(Directory.GetCurrentDirectory & "\xml\vydejka.ini")
+                        Using outfile As New StreamWriter(Directory.GetCurrentDirectory & "/xml/vydejka.ini")
                             outfile.WriteLine("[XML]")
-                            outfile.WriteLine("input_xml=" & Directory.GetCurrentDirectory & "\xml\" + vysl)
-                            outfile.WriteLine("response_dir=" & Directory.GetCurrentDirectory & "\xml\response")
+                            outfile.WriteLine("input_xml=" & Directory.GetCurrentDirectory & "/xml/" + vysl)
+                            outfile.WriteLine("response_dir=" & Directory.GetCurrentDirectory & "/xml/response")
                             outfile.WriteLine("database=" + database)
                             outfile.WriteLine("check_duplicity=0")
                             outfile.WriteLine("action_after_processing=1")
@@ -530,12 +530,12 @@ Public Class ExportDat
                             End If
                         End If
                         dejLog.SaveLog(logFile, "Odesílání do SW Pohoda.")
-                        Dim parameter = "/XML """ & LoginName & """ """ & LoginPass & """ """ & Directory.GetCurrentDirectory & "\xml\vydejka.ini"""
-                        Dim proces = Diagnostics.Process.Start(cesta & "\pohoda.exe", parameter)
+                        Dim parameter = "/XML """ & LoginName & """ """ & LoginPass & """ """ & Directory.GetCurrentDirectory & "/xml/vydejka.ini"""
+                        Dim proces = Diagnostics.Process.Start(cesta & "/pohoda.exe", parameter)
                         proces.WaitForExit()
                         proces.Close()
-                        Kill(Directory.GetCurrentDirectory & "\xml\vydejka.ini")
-                        Dim pohodaReportErr = New KontrolaXml().KontrolaXml(Directory.GetCurrentDirectory & "\xml\response\" + vysl)
+                        Kill(Directory.GetCurrentDirectory & "/xml/vydejka.ini")
+                        Dim pohodaReportErr = New KontrolaXml().KontrolaXml(Directory.GetCurrentDirectory & "/xml/response/" + vysl)
                         If pohodaReportErr <> "" Then
                             dejLog.SaveLogChyba(logFile, pohodaReportErr)
                             chtext = chtext + "Import výdejky neproběhl: " & pohodaReportErr
@@ -565,7 +565,7 @@ Public Class ExportDat
                     Try
                         Dim xmlSettings = New XmlWriterSettings() With {.Indent = True}
                         Dim datum = Date.Now.Year & "-" & Date.Now.Month.ToString("D2") & "-" & Date.Now.Day.ToString("D2")
-                        Using writer = XmlWriter.Create(Directory.GetCurrentDirectory & "\xml\" + vysl, xmlSettings)
+                        Using writer = XmlWriter.Create(Directory.GetCurrentDirectory & "/xml/" + vysl, xmlSettings)
                             writer.WriteStartDocument()
                             writer.WriteStartElement("dat", "dataPack", "http://www.stormware.cz/schema/version_2/data.xsd")
                             writer.WriteAttributeString("xmlns", "typ", Nothing, "http://www.stormware.cz/schema/version_2/type.xsd")
@@ -659,10 +659,10 @@ Public Class ExportDat
                             writer.Flush()
                         End Using
                         dejLog.SaveLog(logFile, "Vytvořen XML soubor.")
-                        Using outfile As New StreamWriter(Directory.GetCurrentDirectory & "\xml\inventura.ini")
+                        Using outfile As New StreamWriter(Directory.GetCurrentDirectory & "/xml/inventura.ini")
                             outfile.WriteLine("[XML]")
-                            outfile.WriteLine("input_xml=" & Directory.GetCurrentDirectory & "\xml\" + vysl)
-                            outfile.WriteLine("response_dir=" & Directory.GetCurrentDirectory & "\xml\response")
+                            outfile.WriteLine("input_xml=" & Directory.GetCurrentDirectory & "/xml/" + vysl)
+                            outfile.WriteLine("response_dir=" & Directory.GetCurrentDirectory & "/xml/response")
                             outfile.WriteLine("database=" + database)
                             outfile.WriteLine("check_duplicity=0")
                             outfile.WriteLine("action_after_processing=1")
@@ -690,12 +690,12 @@ Public Class ExportDat
                             End If
                         End If
                         dejLog.SaveLog(logFile, "Odesílání do SW Pohoda.")
-                        Dim parameter = "/XML """ & LoginName & """ """ & LoginPass & """ """ & Directory.GetCurrentDirectory & "\xml\inventura.ini"""
-                        Dim proces = Diagnostics.Process.Start(cesta & "\pohoda.exe", parameter)
+                        Dim parameter = "/XML """ & LoginName & """ """ & LoginPass & """ """ & Directory.GetCurrentDirectory & "/xml/inventura.ini"""
+                        Dim proces = Diagnostics.Process.Start(cesta & "/pohoda.exe", parameter)
                         proces.WaitForExit()
                         proces.Close()
-                        Kill(Directory.GetCurrentDirectory & "\xml\inventura.ini")
-                        Dim pohodaReportErr = New KontrolaXml().KontrolaXml(Directory.GetCurrentDirectory & "\xml\response\" + vysl)
+                        Kill(Directory.GetCurrentDirectory & "/xml/inventura.ini")
+                        Dim pohodaReportErr = New KontrolaXml().KontrolaXml(Directory.GetCurrentDirectory & "/xml/response/" + vysl)
                         If pohodaReportErr <> "" Then
                             dejLog.SaveLogChyba(logFile, pohodaReportErr)
                             chtext = chtext + "Import Inventurního seznamu neproběhl: " & pohodaReportErr
@@ -736,7 +736,7 @@ Public Class ExportDat
                         Try
                             Dim xmlSettings = New XmlWriterSettings() With {.Indent = True}
                             Dim datum = Date.Now.Year & "-" & Date.Now.Month.ToString("D2") & "-" & Date.Now.Day.ToString("D2")
-                            Using writer = XmlWriter.Create(Directory.GetCurrentDirectory & "\xml\" + vysl, xmlSettings)
+                            Using writer = XmlWriter.Create(Directory.GetCurrentDirectory & "/xml/" + vysl, xmlSettings)
                                 writer.WriteStartDocument()
                                 writer.WriteStartElement("dat", "dataPack", "http://www.stormware.cz/schema/version_2/data.xsd")
                                 writer.WriteAttributeString("xmlns", "typ", Nothing, "http://www.stormware.cz/schema/version_2/type.xsd")
@@ -823,10 +823,10 @@ Public Class ExportDat
                                 writer.Flush()
                             End Using
                             dejLog.SaveLog(logFile, "Vytvořen XML soubor.")
-                            Using outfile As New StreamWriter(Directory.GetCurrentDirectory & "\xml\objednavka.ini")
+                            Using outfile As New StreamWriter(Directory.GetCurrentDirectory & "/xml/objednavka.ini")
                                 outfile.WriteLine("[XML]")
-                                outfile.WriteLine("input_xml=" & Directory.GetCurrentDirectory & "\xml\" + vysl)
-                                outfile.WriteLine("response_dir=" & Directory.GetCurrentDirectory & "\xml\response")
+                                outfile.WriteLine("input_xml=" & Directory.GetCurrentDirectory & "/xml/" + vysl)
+                                outfile.WriteLine("response_dir=" & Directory.GetCurrentDirectory & "/xml/response")
                                 outfile.WriteLine("database=" + database)
                                 outfile.WriteLine("check_duplicity=0")
                                 outfile.WriteLine("action_after_processing=1")
@@ -854,12 +854,12 @@ Public Class ExportDat
                                 End If
                             End If
                             dejLog.SaveLog(logFile, "Odesílání do SW Pohoda.")
-                            Dim parameter = "/XML """ & LoginName & """ """ & LoginPass & """ """ & Directory.GetCurrentDirectory & "\xml\objednavka.ini"""
-                            Dim proces = Diagnostics.Process.Start(cesta & "\pohoda.exe", parameter)
+                            Dim parameter = "/XML """ & LoginName & """ """ & LoginPass & """ """ & Directory.GetCurrentDirectory & "/xml/objednavka.ini"""
+                            Dim proces = Diagnostics.Process.Start(cesta & "/pohoda.exe", parameter)
                             proces.WaitForExit()
                             proces.Close()
-                            Kill(Directory.GetCurrentDirectory & "\xml\objednavka.ini")
-                            Dim pohodaReportErr = New KontrolaXml().KontrolaXml(Directory.GetCurrentDirectory & "\xml\response\" + vysl)
+                            Kill(Directory.GetCurrentDirectory & "/xml/objednavka.ini")
+                            Dim pohodaReportErr = New KontrolaXml().KontrolaXml(Directory.GetCurrentDirectory & "/xml/response/" + vysl)
                             If pohodaReportErr <> "" Then
                                 dejLog.SaveLogChyba(logFile, pohodaReportErr)
                                 chtext = chtext + "Import objednávky neproběhl: " & pohodaReportErr
@@ -890,7 +890,7 @@ Public Class ExportDat
                     Try
                         Dim xmlSettings = New XmlWriterSettings() With {.Indent = True}
                         Dim datum = Date.Now.Year & "-" & Date.Now.Month.ToString("D2") & "-" & Date.Now.Day.ToString("D2")
-                        Using writer = XmlWriter.Create(Directory.GetCurrentDirectory & "\xml\" + vysl, xmlSettings)
+                        Using writer = XmlWriter.Create(Directory.GetCurrentDirectory & "/xml/" + vysl, xmlSettings)
                             writer.WriteStartDocument()
                             writer.WriteStartElement("dat", "dataPack", "http://www.stormware.cz/schema/version_2/data.xsd") 'dataPack
                             writer.WriteAttributeString("xmlns", "typ", Nothing, "http://www.stormware.cz/schema/version_2/type.xsd") 'xmlns:typ
@@ -982,10 +982,10 @@ Public Class ExportDat
                             writer.Flush()
                         End Using
                         dejLog.SaveLog(logFile, "Vytvořen XML soubor.")
-                        Using outfile As New StreamWriter(Directory.GetCurrentDirectory & "\xml\prodejka.ini")
+                        Using outfile As New StreamWriter(Directory.GetCurrentDirectory & "/xml/prodejka.ini")
                             outfile.WriteLine("[XML]")
-                            outfile.WriteLine("input_xml=" & Directory.GetCurrentDirectory & "\xml\" + vysl)
-                            outfile.WriteLine("response_dir=" & Directory.GetCurrentDirectory & "\xml\response")
+                            outfile.WriteLine("input_xml=" & Directory.GetCurrentDirectory & "/xml/" + vysl)
+                            outfile.WriteLine("response_dir=" & Directory.GetCurrentDirectory & "/xml/response")
                             outfile.WriteLine("database=" + database)
                             outfile.WriteLine("check_duplicity=0")
                             outfile.WriteLine("action_after_processing=1")
@@ -1013,11 +1013,11 @@ Public Class ExportDat
                             End If
                         End If
                         dejLog.SaveLog(logFile, "Odesílání do SW Pohoda.")
-                        Dim parameter = "/XML """ & LoginName & """ """ & LoginPass & """ """ & Directory.GetCurrentDirectory & "\xml\prodejka.ini"""
-                        Dim proces = Diagnostics.Process.Start(cesta & "\pohoda.exe", parameter)
+                        Dim parameter = "/XML """ & LoginName & """ """ & LoginPass & """ """ & Directory.GetCurrentDirectory & "/xml/prodejka.ini"""
+                        Dim proces = Diagnostics.Process.Start(cesta & "/pohoda.exe", parameter)
                         proces.WaitForExit()
                         proces.Close()
-                        Dim pohodaReportErr = New KontrolaXml().KontrolaXml(Directory.GetCurrentDirectory & "\xml\response\" + vysl)
+                        Dim pohodaReportErr = New KontrolaXml().KontrolaXml(Directory.GetCurrentDirectory & "/xml/response/" + vysl)
                         If pohodaReportErr <> "" Then
                             dejLog.SaveLogChyba(logFile, pohodaReportErr)
                             chtext = chtext + "Import prodejky neproběhl: " & pohodaReportErr
@@ -1030,7 +1030,7 @@ Public Class ExportDat
                         chtext = chtext + "Import prodejky neproběhl: " & expr.Message
                         ok1 = False
                     End Try
-                    Kill(Directory.GetCurrentDirectory & "\xml\prodejka.ini")
+                    Kill(Directory.GetCurrentDirectory & "/xml/prodejka.ini")
                 End If
             Next
             dejLog.SaveLog(logFile, "Konec přenosu - prodejka.")
@@ -1058,7 +1058,7 @@ Public Class ExportDat
                             skladPrevodky = sklPrev
                         End If
                         datum = Date.Now.Year & "-" & Date.Now.Month.ToString("D2") & "-" & Date.Now.Day.ToString("D2")
-                        Using writer = XmlWriter.Create(Directory.GetCurrentDirectory & "\xml\" + vysl, xmlSettings)
+                        Using writer = XmlWriter.Create(Directory.GetCurrentDirectory & "/xml/" + vysl, xmlSettings)
                             writer.WriteStartDocument()
                             writer.WriteStartElement("dat", "dataPack", "http://www.stormware.cz/schema/version_2/data.xsd") 'dataPack
                             writer.WriteAttributeString("xmlns", "typ", Nothing, "http://www.stormware.cz/schema/version_2/type.xsd") 'xmlns:typ
@@ -1144,10 +1144,10 @@ Public Class ExportDat
                             writer.Flush()
                         End Using
                         dejLog.SaveLog(logFile, "Vytvořen XML soubor.")
-                        Using outfile As New StreamWriter(Directory.GetCurrentDirectory & "\xml\prevodka.ini")
+                        Using outfile As New StreamWriter(Directory.GetCurrentDirectory & "/xml/prevodka.ini")
                             outfile.WriteLine("[XML]")
-                            outfile.WriteLine("input_xml=" & Directory.GetCurrentDirectory & "\xml\" + vysl)
-                            outfile.WriteLine("response_dir=" & Directory.GetCurrentDirectory & "\xml\response")
+                            outfile.WriteLine("input_xml=" & Directory.GetCurrentDirectory & "/xml/" + vysl)
+                            outfile.WriteLine("response_dir=" & Directory.GetCurrentDirectory & "/xml/response")
                             outfile.WriteLine("database=" + database)
                             outfile.WriteLine("check_duplicity=0")
                             outfile.WriteLine("action_after_processing=1")
@@ -1175,12 +1175,12 @@ Public Class ExportDat
                             End If
                         End If
                         dejLog.SaveLog(logFile, "Odesílání do SW Pohoda.")
-                        Dim parameter = "/XML """ & LoginName & """ """ & LoginPass & """ """ & Directory.GetCurrentDirectory & "\xml\prevodka.ini"""
-                        Dim proces = Diagnostics.Process.Start(cesta & "\pohoda.exe", parameter)
+                        Dim parameter = "/XML """ & LoginName & """ """ & LoginPass & """ """ & Directory.GetCurrentDirectory & "/xml/prevodka.ini"""
+                        Dim proces = Diagnostics.Process.Start(cesta & "/pohoda.exe", parameter)
                         proces.WaitForExit()
                         proces.Close()
-                        Kill(Directory.GetCurrentDirectory & "\xml\prevodka.ini")
-                        Dim pohodaReportErr = New KontrolaXml().KontrolaXml(Directory.GetCurrentDirectory & "\xml\response\" + vysl)
+                        Kill(Directory.GetCurrentDirectory & "/xml/prevodka.ini")
+                        Dim pohodaReportErr = New KontrolaXml().KontrolaXml(Directory.GetCurrentDirectory & "/xml/response/" + vysl)
                         If pohodaReportErr <> "" Then
                             dejLog.SaveLogChyba(logFile, pohodaReportErr)
                             chtext = chtext + "Import převodky neproběhl: " & pohodaReportErr

@@ -99,7 +99,7 @@ Public Class Hlavni
         obslNast.NactiNast()
         obslNast.LoadNastOstatni()
         Dim hl As String = "Program spuštěn."
-        For Each command In My.Application.CommandLineArgs
+        For Each command As String In My.Application.CommandLineArgs
             ' This test reads LoadZasoby as set so far in the loop, so a "sklad:" switch counts
             ' only when it comes after "/zasoby". The match ignores case but Replace does not, so
             ' only a lower-case prefix is removed from the value.
@@ -148,8 +148,8 @@ Public Class Hlavni
         If Directory.Exists("xml") = False Then
             Directory.CreateDirectory("xml")
         End If
-        If Directory.Exists("xml\response") = False Then
-            Directory.CreateDirectory("xml\response")
+        If Directory.Exists("xml/response") = False Then
+            Directory.CreateDirectory("xml/response")
         End If
         If Directory.Exists("Data") = False Then
             Directory.CreateDirectory("Data")
@@ -157,8 +157,8 @@ Public Class Hlavni
         If Directory.Exists("Import") = False Then
             Directory.CreateDirectory("Import")
         End If
-        If Directory.Exists("Import\Archiv") = False Then
-            Directory.CreateDirectory("Import\Archiv")
+        If Directory.Exists("Import/Archiv") = False Then
+            Directory.CreateDirectory("Import/Archiv")
         End If
         ' Applies the same rule as ChBZalozKarty_CheckedChanged to the state present at load.
         If ChBZalozKarty.Checked Then
@@ -167,7 +167,7 @@ Public Class Hlavni
             TBCenSkp.Enabled = False
         End If
         Dim pom As New Help
-        pom.vytvorSlozku()
+        pom.d()
 
         ' In automatic mode the form stays disabled, and the matching completion handler closes it
         ' once its data are sent.
@@ -419,7 +419,7 @@ Public Class Hlavni
             Me.Enabled = False
             Dim export As New ExportDat
             Dim pom As String = ""
-            export.Export(pom, True)
+            export.b(pom, True)
         Else
             dejLog.SaveLogChyba(LogFileName, KontrSql.KontrNastSql(False))
             messPJ.ShowIn("Chyba", KontrSql.KontrNastSql(False))
@@ -432,7 +432,7 @@ Public Class Hlavni
         BKontrData.Enabled = False
         BExpData.Enabled = False
         Dim imp As New NactiData
-        imp.NactiData()
+        imp.Dej()
     End Sub
     Private Sub PBKontrData_Click(sender As Object, e As EventArgs) Handles BKontrData.Click
         Me.Enabled = False
@@ -725,7 +725,7 @@ Public Class Hlavni
     ''' TBDBPath.
     ''' </summary>
     Private Sub SendFileToDB(ByVal typ As String, ByVal icZak As String)
-        Dim path As String = Directory.GetCurrentDirectory & "\data\"
+        Dim path As String = Directory.GetCurrentDirectory & "/data/"
         If IsNothing(icZak) = False Then
             If icZak.Equals("") = False Then path &= icZak & "_"
         End If
@@ -737,7 +737,7 @@ Public Class Hlavni
             Dim pathDB As String = TBDBPath.Text
             ' The test is case-sensitive. A path that already contains "Data" anywhere is used as
             ' it is.
-            If pathDB.Contains("Data") = False Then pathDB &= "\Data"
+            If pathDB.Contains("Data") = False Then pathDB &= "/Data"
             pathDB &= fWork.GetLomeno(pathDB)
             Dim pathDBT As String = pathDB
             Dim pomTyp = typ

@@ -45,7 +45,7 @@ Public Class KontrolaZasob
             setting.Indent = True
             ' The request goes to xml\ under the current directory. The response is read from
             ' xml\response\ under the same file name.
-            Using writer As XmlWriter = XmlWriter.Create(Directory.GetCurrentDirectory & "\xml\" & fileName & ".xml", setting)
+            Using writer As XmlWriter = XmlWriter.Create(Directory.GetCurrentDirectory & "/xml/" & fileName & ".xml", setting)
                 writer.WriteStartDocument()
                 writer.WriteStartElement("dat", "dataPack", "http://www.stormware.cz/schema/version_2/data.xsd")
                 writer.WriteAttributeString("xmlns", "stk", Nothing, "http://www.stormware.cz/schema/version_2/stock.xsd")
@@ -108,7 +108,7 @@ Public Class KontrolaZasob
             dejLog.SaveLog(LogFileName, "Vytvořen XML soubor pro získání ID.")
 
             Dim chyba As String = ""
-            Dim fileNameRes As String = Directory.GetCurrentDirectory & "\xml\response\" & fileName & ".xml"
+            Dim fileNameRes As String = Directory.GetCurrentDirectory & "/xml/response/" & fileName & ".xml"
 
             ' Pohoda is called only if at least one request element was written.
             If zahajit Then

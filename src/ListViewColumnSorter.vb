@@ -52,9 +52,9 @@ Public Class ListViewColumnSorter
         listviewY = CType(y, ListViewItem)
 
         ' Porovnání text
-        If ColumnToSort = 0 Then
-            ' Column 0 is compared as whole numbers, so "9" sorts before "10". Its text must
-            ' convert with CInt, or the comparison throws.
+        If ColumnToSort = 0 AndAlso IsNumeric(listviewX.SubItems(0).Text) AndAlso IsNumeric(listviewY.SubItems(0).Text) Then
+            ' Column 0 is compared as whole numbers when both texts are numbers, so "9" sorts
+            ' before "10"; other texts, such as dates, are compared as text.
             compareResult = ObjectCompare.Compare(CType((CInt(listviewX.SubItems(ColumnToSort).Text)), Integer), CType((CInt(listviewY.SubItems(ColumnToSort).Text)), Integer))
         Else
             compareResult = ObjectCompare.Compare(listviewX.SubItems(ColumnToSort).Text, listviewY.SubItems(ColumnToSort).Text)

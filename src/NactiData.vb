@@ -21,7 +21,7 @@ Public Class NactiData
         For i = 0 To System.IO.Directory.GetFiles(path).Count - 1
             Dim x = System.IO.Directory.GetFiles(path).GetValue(i)
             Dim x1 As String = CStr(x)
-            Dim name As String = x1.Substring(x1.LastIndexOf("\") + 1)
+            Dim name As String = IO.Path.GetFileName(x1)
             If name.Contains(subStr) Then spFile.Add(name)
         Next
         Return spFile
@@ -31,15 +31,15 @@ Public Class NactiData
         PrenesSoubor = False
         Dim x = System.IO.Directory.GetFiles(folderOdkud).GetValue(poradi)
         Dim nazev As String = CStr(x)
-        nazev = nazev.Substring(nazev.LastIndexOf("\") + 1)
+        nazev = IO.Path.GetFileName(nazev)
         If selFile = nazev Or selFile = "vse" Then
 
             If nazev.Contains(".dat") Then
                 dejLog.SaveLog(Hlavni.LogFileName, "Přenos souboru " & selFile & " z " & folderOdkud & " do " & folderKam)
                 Dim odkud As String = CStr(System.IO.Directory.GetFiles(folderOdkud).GetValue(poradi))
-                ' The substring keeps the leading backslash, so folderKam needs no trailing
-                ' separator: a source ending in "\a.dat" becomes folderKam & "\a.dat".
-                Dim kam As String = folderKam & odkud.Substring(odkud.LastIndexOf("\"))
+                ' folderKam needs no trailing separator: a source named "a.dat" becomes
+                ' folderKam & "/a.dat".
+                Dim kam As String = folderKam & "/" & IO.Path.GetFileName(odkud)
                 ' File.Move throws if the target exists, so an older copy in the target folder is
                 ' replaced.
                 If System.IO.File.Exists(kam) Then System.IO.File.Delete(kam)
@@ -62,10 +62,10 @@ Public Class NactiData
                 If pathImport <> "" Then
                     ' A path containing "Data" anywhere is used as given; any other path gets
                     ' "\Data" appended.
-                    If Not pathImport.Contains("Data") Then pathImport = pathImport & "\Data"
+                    If Not pathImport.Contains("Data") Then pathImport = pathImport & "/Data"
                     pathImportExists = IO.Directory.Exists(pathImport)
                     ' Import is resolved against the current working directory.
-                    Dim pathData = IO.Directory.GetCurrentDirectory & "\Import"
+                    Dim pathData = IO.Directory.GetCurrentDirectory & "/Import"
                     pathDataExists = IO.Directory.Exists(pathData)
                     If pathImportExists Then
                         Dim celek = System.IO.Directory.GetFiles(pathImport).Count
@@ -161,7 +161,7 @@ Public Class NactiData
     End Sub
     'Načte soubory
     Private Sub ImportDat()
-        Dim pathData = IO.Directory.GetCurrentDirectory & "\Import"
+        Dim pathData = IO.Directory.GetCurrentDirectory & "/Import"
         Dim di As New IO.DirectoryInfo(pathData)
         Dim aryFi As IO.FileInfo()
         Dim fi As IO.FileInfo
@@ -171,7 +171,7 @@ Public Class NactiData
         aryFi = di.GetFiles("*.*")
         For Each fi In aryFi
             Dim archiv As String = fi.FullName
-            Dim doArchivu As String = IO.Directory.GetCurrentDirectory & "\Import\Archiv\" & fi.Name
+            Dim doArchivu As String = IO.Directory.GetCurrentDirectory & "/Import/Archiv/" & fi.Name
 
             Dim radky(2) As String
             Dim i As Integer = 0
@@ -214,8 +214,8 @@ Public Class NactiData
                         ' day, hour, minute and second, so archive names sort by time.
                         Dim dati_sys = CStr(DateTime.Now.Year) & DateTime.Now.Month.ToString("D2") & DateTime.Now.Day.ToString("D2") & DateTime.Now.Hour.ToString("D2") & DateTime.Now.Minute.ToString("D2") & DateTime.Now.Second.ToString("D2")
                         Dim path = archiv.Substring(0, archiv.LastIndexOf("\") + 1)
-                        Dim fname = archiv.Substring(archiv.LastIndexOf("\") + 1, archiv.Length - archiv.LastIndexOf("\") - 1)
-                        doArchivu = doArchivu.Substring(0, doArchivu.LastIndexOf("\") + 1) + dati_sys + "_" + fname
+                        Dim fname = IO.Path.GetFileName(archiv)
+                        doArchivu = doArchivu.Substring(0, doArchivu.LastIndexOf("/") + 1) + dati_sys + "_" + fname
                         ' If the move fails, the error is logged with the path and the file stays
                         ' in Import, so the next load reads its rows again.
                         System.IO.File.Move(archiv, doArchivu)

@@ -28,7 +28,7 @@ Public Class Naslouchat
             Try
                 For i As Integer = 0 To Directory.GetFiles(pathData).Count - 1
                     Dim fil As String = Directory.GetFiles(pathData).GetValue(i)
-                    fil = fil.Substring(fil.LastIndexOf("\") + 1)
+                    fil = Path.GetFileName(fil)
                     If fil.ToLower.Contains(".dat") Then
                         newFile = True
                         dejLog.SaveLog(logFileName, "Nalezen sobor: " + fil + " - bude zpracován")
@@ -138,7 +138,7 @@ Public Class Naslouchat
         Dim pathData As String = ""
         pathData = Hlavni.TBDBPath.Text
         If pathData.Length > 0 Then
-            If Not pathData.EndsWith("Data", StringComparison.Ordinal) Then pathData += "\Data"
+            If Not pathData.EndsWith("Data", StringComparison.Ordinal) Then pathData += "/Data"
         End If
         Return pathData
     End Function
@@ -167,7 +167,7 @@ Public Class Naslouchat
     ''' day.
     ''' </summary>
     Private Sub MoveToArchiv(fil As String, pomName As String)
-        Dim pomnam As String = Directory.GetCurrentDirectory + "\Import\Archiv\" + dWork.GetDnesStamp + "_" + pomName
+        Dim pomnam As String = Directory.GetCurrentDirectory + "/Import/Archiv/" + dWork.GetDnesStamp + "_" + pomName
         File.Move(fil, pomnam)
     End Sub
 
@@ -222,7 +222,7 @@ Public Class Naslouchat
             If pathData.Length > 0 Then
                 For Each fil In Directory.GetFiles(pathData)
                     Dim pomfil As String = fil
-                    pomfil = pomfil.Substring(pomfil.LastIndexOf("\") + 1)
+                    pomfil = Path.GetFileName(pomfil)
                     If pomfil.ToLower.Contains(".poz") Then
                         If pomfil.Contains("_zasoby.poz") And Not .ChBZasoby.Checked Then
                             .ChBZasoby.Checked = True

@@ -16,8 +16,8 @@ Public Class RecoveryFile
             ' The main form stays disabled while the dialog is open and the file is copied, and is
             ' re-enabled at the end of this method.
             .Enabled = False
-            Dim imArchiv As String = IO.Directory.GetCurrentDirectory() & "\Import\Archiv"
-            Dim imCurr As String = IO.Directory.GetCurrentDirectory() & "\Import"
+            Dim imArchiv As String = IO.Directory.GetCurrentDirectory() & "/Import/Archiv"
+            Dim imCurr As String = IO.Directory.GetCurrentDirectory() & "/Import"
             ' Cleared first so a dialog closed without a choice (Escape, or Enter with an empty
             ' search box) leaves it empty and nothing is restored.
             .selFile = ""
@@ -35,7 +35,7 @@ Public Class RecoveryFile
                 ' matches, nothing is copied and no message is shown.
                 For i As Integer = 0 To IO.Directory.GetFiles(imArchiv).Count - 1 Step 1
                     Dim fileName As String = CStr(IO.Directory.GetFiles(imArchiv).GetValue(i))
-                    fileName = fileName.Substring(fileName.LastIndexOf("\") + 1)
+                    fileName = IO.Path.GetFileName(fileName)
                     Dim fileSel As String = .selFile
 
                     If fileName = .selFile Then
@@ -49,13 +49,13 @@ Public Class RecoveryFile
 
                             ' File.Copy without overwrite throws when the target exists, so an
                             ' existing file is deleted first.
-                            If IO.File.Exists(imCurr & "\" & newFileName) Then
+                            If IO.File.Exists(imCurr & "/" & newFileName) Then
                                 dejLog.SaveLog(.LogFileName, "Soubor nalezen v cíli a smazán.")
-                                IO.File.Delete(imCurr & "\" & newFileName)
+                                IO.File.Delete(imCurr & "/" & newFileName)
                             End If
 
 
-                            IO.File.Copy(imArchiv & "\" & fileName, imCurr & "\" & newFileName)
+                            IO.File.Copy(imArchiv & "/" & fileName, imCurr & "/" & newFileName)
 
                             dejLog.SaveLog(.LogFileName, "Soubor " & newFileName & " byl obnoven. Lze ho znovu načíst.")
                             messPJ.ShowIn("Info", "Soubor " & newFileName & " byl obnoven. Lze ho znovu načíst.")
