@@ -591,6 +591,8 @@ Public Class Hlavni
             End If
             If LoadServisy = True Then
                 dejLog.SaveLog(LogFileName, "Automatické načtení servisů dokončeno.")
+                ' Mono closes no disabled form, so the form is enabled first, as after "/zasoby".
+                Me.Enabled = True
                 Me.Close()
             Else
                 Dim pom As String = "Načtení všech požadovaných dat."
@@ -620,6 +622,8 @@ Public Class Hlavni
             End If
             If LoadObjednavkyP = True Then
                 dejLog.SaveLog(LogFileName, "Automatické načtení objednávekP dokončeno.")
+                ' Mono closes no disabled form, so the form is enabled first, as after "/zasoby".
+                Me.Enabled = True
                 Me.Close()
             Else
                 Dim pom As String = "Načtení všech požadovaných dat."
@@ -648,6 +652,8 @@ Public Class Hlavni
             End If
             If LoadZakazky = True Then
                 dejLog.SaveLog(LogFileName, "Automatické načtení zakázek dokončeno.")
+                ' Mono closes no disabled form, so the form is enabled first, as after "/zasoby".
+                Me.Enabled = True
                 Me.Close()
             Else
                 NactiComboBoxy()
@@ -674,6 +680,8 @@ Public Class Hlavni
             End If
             If LoadSklady Then
                 dejLog.SaveLog(LogFileName, "Automatické načtení skladů dokončeno.")
+                ' Mono closes no disabled form, so the form is enabled first, as after "/zasoby".
+                Me.Enabled = True
                 Me.Close()
             Else
                 Dim pom As String = "Načtení všech požadovaných dat."

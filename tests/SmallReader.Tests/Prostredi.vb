@@ -84,8 +84,9 @@ Public Class Prostredi
             l.Start()
             sqlPort = CType(l.LocalEndpoint, IPEndPoint).Port
             l.Stop()
-            sqlServer = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(StubsBin, "sqlserver.exe") & """ " & sqlPort) With {.UseShellExecute = False})
-            AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() sqlServer.Kill()
+            sqlServer = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(StubsBin, "sqlserver.exe") & """ " & sqlPort) With {
+                .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() sqlServer.Kill()
             Thread.Sleep(1500)
         End If
         Return sqlPort
@@ -135,7 +136,7 @@ Public Class Prostredi
                 Zpravy.Add(okno.Text & ": " & String.Join(" ", okno.Controls.OfType(Of Label).Select(Function(l) l.Text)))
                 okno.Close()
             ElseIf NaOkno IsNot Nothing Then
-                NaOkno(okno)
+                NaOkno.Invoke(okno)
             End If
         Next
     End Sub
