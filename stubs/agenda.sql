@@ -130,7 +130,8 @@ CREATE TABLE Doklady (
     Stredisko TEXT,
     Zakazka TEXT,
     Text TEXT,
-    Poznamka TEXT
+    Poznamka TEXT,
+    Uzivatel TEXT
 );
 CREATE TABLE DokladyPol (
     ID INTEGER PRIMARY KEY AUTOINCREMENT,

@@ -47,10 +47,10 @@ Module Importy
             End If
         Next
 
-        Dim id As Long = Vloz(spojeni, "INSERT INTO Doklady (Typ, Podtyp, Datum, RefAdresa, Sklad, Stredisko, Zakazka, Text, Poznamka) VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8)",
+        Dim id As Long = Vloz(spojeni, "INSERT INTO Doklady (Typ, Podtyp, Datum, RefAdresa, Sklad, Stredisko, Zakazka, Text, Poznamka, Uzivatel) VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9)",
                               typ, Text(h, "orderType") & Text(h, "paymentType", "paymentType"), Text(h, "date"), Prazdne(adresa), Prazdne(sklad),
                               Prazdne(Text(h, "centre", "ids") & Text(h, "centreDestination", "ids")), Prazdne(Text(h, "contract", "ids")),
-                              Text(h, "text"), Text(h, "intNote") & Text(h, "note"))
+                              Text(h, "text"), Text(h, "intNote") & Text(h, "note"), Uzivatel)
         For Each polozka In polozky
             Vloz(spojeni, "INSERT INTO DokladyPol (RefDoklad, RefSKz, Text, Mnozstvi, MJ) VALUES (@p0, @p1, @p2, @p3, @p4)",
                  id, Prazdne(Text(polozka, "stockItem", "stockItem", "id")), Text(polozka, "text"),

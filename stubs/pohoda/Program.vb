@@ -12,6 +12,8 @@ Module Program
     ''' <summary>
     ''' The prefixes of the responses and their namespaces, declared on rsp:responsePack.
     ''' </summary>
+    ''' <summary>The user named on the command line; imported documents record it.</summary>
+    Public Uzivatel As String = ""
     Public ReadOnly Prostory As New Dictionary(Of String, String) From {
         {"rsp", Schema & "response.xsd"}, {"rdc", Schema & "documentresponse.xsd"},
         {"typ", Schema & "type.xsd"}, {"lStk", Schema & "list_stock.xsd"}, {"stk", Schema & "stock.xsd"},
@@ -36,6 +38,7 @@ Module Program
             Console.Error.WriteLine("Použití: pohoda.exe /XML ""uživatel"" ""heslo"" ""soubor.ini""")
             Return 1
         End If
+        Uzivatel = args(1)
         Dim ini As Dictionary(Of String, String) = NactiIni(Cesta(args(3)))
         Dim vstup As String = Cesta(ini("input_xml"))
         Dim slozka As String = Cesta(ini("response_dir"))

@@ -39,7 +39,22 @@ Public Class Prostredi
         File.WriteAllText("nastav.csv", If(csv, Formular()) & vbNewLine)
         AddHandler casovac.Tick, AddressOf ZavriOkna
         casovac.Start()
+        AddHandler Application.ThreadException, AddressOf Vyjimka
     End Sub
+
+    Private Sub Vyjimka(sender As Object, e As ThreadExceptionEventArgs)
+        Zpravy.Add("Výjimka: " & e.Exception.ToString)
+    End Sub
+
+    ''' <summary>Writes a handheld file into the shared folder's Data, one row per line.</summary>
+    Public Sub Dat(nazev As String, ParamArray radky() As String)
+        File.WriteAllLines(Path.Combine(Sdilena, "Data", nazev), radky)
+    End Sub
+
+    ''' <summary>The main window's list rows, each row's columns joined by ";".</summary>
+    Public Function Radky() As List(Of String)
+        Return Hlavni.LVData.Items.Cast(Of ListViewItem).Select(Function(i) String.Join(";", i.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))).ToList
+    End Function
 
     ''' <summary>
     ''' A nastav.csv line: the shared folder, the store HLAVNI, every list ticked, VAT 12/10/21, with
@@ -136,13 +151,19 @@ Public Class Prostredi
                 Zpravy.Add(okno.Text & ": " & String.Join(" ", okno.Controls.OfType(Of Label).Select(Function(l) l.Text)))
                 okno.Close()
             ElseIf NaOkno IsNot Nothing Then
-                NaOkno.Invoke(okno)
+                Try
+                    NaOkno.Invoke(okno)
+                Catch ex As Exception
+                    Zpravy.Add("Výjimka v testu: " & ex.ToString)
+                    okno.Close()
+                End Try
             End If
         Next
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         casovac.Stop()
+        RemoveHandler Application.ThreadException, AddressOf Vyjimka
         For Each okno As Form In Application.OpenForms.Cast(Of Form).ToList
             If Not TypeOf okno Is SmallReader.Hlavni Then okno.Dispose()
         Next
