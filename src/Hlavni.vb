@@ -199,7 +199,7 @@ Public Class Hlavni
             progress.ShowIn(ProgressBarStyle.Marquee, "Automat", "Vytvoření seznamu servisů pro SReader.", "", "")
             dejLog.SaveLog(LogFileName, "Vytvoření seznamu servisů pro SReader.")
             ' The condition keeps only records whose DatVyrizeno is null.
-            NactiSrv.Nacti(RowSql, autoservis, "DatVyrizeno is null")
+            NactiSrv.Nacti(RowSql, autoservis, "DatVyrizeno is null", True, RowPoh.icZak)
         End If
         If LoadObjednavkyP = True Then
             Enabled = False

@@ -341,6 +341,9 @@ Public Class Naslouchat
         konec = True
         With Hlavni
             .Visible = True
+            ' Mono disables the other forms while this dialog is open, and a disabled form's buttons
+            ' take no PerformClick.
+            .Enabled = True
             If miniClose And newFile Then
                 Call SetOldParamImportu()
                 ' Loading data always runs automatic and not step by step, whatever was saved.

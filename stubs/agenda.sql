@@ -152,6 +152,8 @@ INSERT INTO Serv (Cislo, Datum, Firma, Popis, SPZ, DatVyrizeno) VALUES
     ('S001', '2026-12-01', 'Novák s.r.o.', 'Výměna oleje', '1A2 3456', NULL),
     ('S002', '2026-12-02', 'Dvořák a syn', 'Servisní prohlídka', '2B3 4567', NULL),
     ('S003', '2026-11-20', 'Novák s.r.o.', 'Oprava brzd', '1A2 3456', '2026-11-25');
+INSERT INTO Servpol (RefAg, RefSKz, RefSKz0, SText, Kod, Mnozstvi, MJ, KcJedn, RelSzDPH, Kc, KcDPH, OrderFld) VALUES
+    (2, 4, 4, 'Filtr olejový', 'FILTR', 1, 'ks', 150, '1', 150, 18, 1);
 INSERT INTO Sklady (IDS, Nazev) VALUES
     ('HLAVNI', 'Hlavní sklad'),
     ('DILNA', 'Sklad dílny');

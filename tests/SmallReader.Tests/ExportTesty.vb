@@ -99,7 +99,7 @@ Public Class ExportTesty
             NactiAZkontroluj(p, "Založení karet proběhlo v pořádku.")
             Exportuj(p, "Import do SW Pohoda dokončen.")
             Assert.Contains(p.Zpravy, Function(z) z.Contains("Servis S999 nenalezen - končím převod."))
-            Assert.Equal({"1;3;Olej motorový 5W-30;OLEJ;l;2;200;2;400;40;1"}, p.Agenda("SELECT RefAg, RefSKz, SText, Kod, MJ, Mnozstvi, KcJedn, RelSzDPH, Kc, KcDPH, OrderFld FROM Servpol"))
+            Assert.Equal({"1;3;Olej motorový 5W-30;OLEJ;l;2;200;2;400;40;1"}, p.Agenda("SELECT RefAg, RefSKz, SText, Kod, MJ, Mnozstvi, KcJedn, RelSzDPH, Kc, KcDPH, OrderFld FROM Servpol WHERE RefAg = 1"))
             Assert.Equal({"400;40;440"}, p.Agenda("SELECT Kc2, KcDPH2, KcCelkem FROM Serv WHERE Cislo = 'S001'"))
             Assert.Equal({"2;2"}, p.Agenda("SELECT Servis, (SELECT Servis FROM SKzBuf WHERE RefSKz = 3) FROM SKz WHERE ID = 3"))
         End Using
