@@ -220,7 +220,9 @@ Public Class Hlavni
         ' BNaslouchat refuses to start and shows an error when TBDBPath is empty.
         If OnLine = True Then
             dejLog.SaveLog(LogFileName, "Automatické spuštění online naslouchání.")
-            BNaslouchat.PerformClick()
+            ' Clicked once the window is shown: Mono hangs when listening hides and shows again a
+            ' window that is still in its Load.
+            BeginInvoke(New MethodInvoker(AddressOf BNaslouchat.PerformClick))
         End If
     End Sub
     ''' <summary>

@@ -102,6 +102,22 @@ Public Class SeznamyTesty
     End Sub
 
     <Fact>
+    Public Sub PrikazovyRadek_OnlineNaslouchaAVyridiPozadavek()
+        Using p As New Prostredi
+            p.Dat("dev3_sklady.poz", "")
+            Dim proces = SpustProgram(p, "/online")
+            Try
+                Dim seznam As String = Path.Combine(p.Sdilena, "Data", "dev3_sklady.txt")
+                p.Cekej(Function() File.Exists(seznam) AndAlso File.ReadAllText(seznam).Contains("DILNA"), 120)
+                Assert.EndsWith(" - dev3", File.ReadAllLines(seznam)(0))
+                Assert.False(proces.HasExited)
+            Finally
+                proces.Kill()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Online_DatSouborZpracujeAPozadavekPripraviSeznamProZarizeni()
         Using p As New Prostredi
             p.Dat("1_#dev1.dat", "prijem;1;8590001000011;2;;x")
