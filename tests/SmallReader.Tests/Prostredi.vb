@@ -102,7 +102,15 @@ Public Class Prostredi
             sqlServer = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(StubsBin, "sqlserver.exe") & """ " & sqlPort) With {
                 .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
             AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() sqlServer.Kill()
-            Thread.Sleep(1500)
+            For pokus As Integer = 1 To 100
+                Try
+                    Using klient As New TcpClient("127.0.0.1", sqlPort)
+                    End Using
+                    Exit For
+                Catch ex As SocketException
+                    Thread.Sleep(200)
+                End Try
+            Next
         End If
         Return sqlPort
     End Function
