@@ -1,4 +1,3 @@
-Imports System.ComponentModel
 Imports System.Data.SqlClient
 
 Namespace PJK
@@ -47,36 +46,21 @@ Namespace PJK
             Public Chyba As String = ""
         End Class
 
-        Private rowSql As SqlWork.RowSqlLogin
-        Private autoservis As Boolean
-        Private podminka As String
-        Private ico As String
-
         ''' <summary>
         ''' Starts reading the services that podminka (a WHERE condition, e.g. "DatVyrizeno is
         ''' null") keeps; autoservis = "autoservis" adds the SPZ. With servisy False nothing is read
         ''' and DejDataPol2 comes with empty lists.
         ''' </summary>
         Public Sub Nacti(rowSql As SqlWork.RowSqlLogin, autoservis As String, podminka As String, Optional servisy As Boolean = True, Optional ico As String = "")
-            Me.rowSql = rowSql
-            Me.autoservis = autoservis = "autoservis"
-            Me.podminka = podminka
-            Me.ico = ico
-            Dim bgw As New BackgroundWorker
-            AddHandler bgw.DoWork, Sub(sender, e) e.Result = If(servisy, Cti(), New Vysledek)
-            AddHandler bgw.RunWorkerCompleted, AddressOf Hotovo
-            bgw.RunWorkerAsync()
-        End Sub
-
-        Private Sub Hotovo(sender As Object, e As RunWorkerCompletedEventArgs)
-            Dim v As Vysledek = e.Result
-            RaiseEvent DejDataPol2(v.Chyba = "", v.Servisy, v.Polozky, v.Chyba)
+            Dim auto As Boolean = autoservis = "autoservis"
+            PohodaDotaz.NaPozadi(Function() If(servisy, Cti(rowSql, auto, podminka, ico), New Vysledek),
+                                 Sub(v, chyba) RaiseEvent DejDataPol2(v.Chyba = "", v.Servisy, v.Polozky, v.Chyba))
         End Sub
 
         ''' <summary>
         ''' Reads Serv and Servpol and writes both files; an error goes into Chyba with empty lists.
         ''' </summary>
-        Private Function Cti() As Vysledek
+        Private Function Cti(rowSql As SqlWork.RowSqlLogin, autoservis As Boolean, podminka As String, ico As String) As Vysledek
             Dim v As New Vysledek
             Dim sqlWork As New SqlWork
             Dim kde As String = If(String.IsNullOrEmpty(podminka), "", " WHERE " & podminka)
@@ -115,34 +99,13 @@ Namespace PJK
                         End While
                     End Using
                 End Using
-                Zapis("servisy", v.Servisy.Select(Function(s) Radek(s.ID, s.Cislo, s.Datum, s.Firma, s.Popis) & If(autoservis, ";" & Radek(s.SPZ), "")))
-                Zapis("servisy_pol", v.Polozky.Select(Function(p) Radek(p.RefAg, p.Cislo, p.RefSKz, p.Kod, p.SText, p.Mnozstvi, p.MJ)))
+                PohodaDotaz.Uloz(ico, "servisy", v.Servisy.Select(Function(s) If(autoservis, {s.ID, s.Cislo, s.Datum, s.Firma, s.Popis, s.SPZ},
+                                                                                  {s.ID, s.Cislo, s.Datum, s.Firma, s.Popis})))
+                PohodaDotaz.Uloz(ico, "servisy_pol", v.Polozky.Select(Function(p) {p.RefAg, p.Cislo, p.RefSKz, p.Kod, p.SText, p.Mnozstvi, p.MJ}))
             Catch ex As Exception
                 Return New Vysledek With {.Chyba = ex.Message}
             End Try
             Return v
         End Function
-
-        ''' <summary>
-        ''' The values joined by ";", with ";" and line breaks inside a value replaced.
-        ''' </summary>
-        Private Function Radek(ParamArray hodnoty As String()) As String
-            Return String.Join(";", hodnoty.Select(Function(h) h.Replace(";", ",").Replace(vbCr, " ").Replace(vbLf, " ")))
-        End Function
-
-        ''' <summary>
-        ''' Writes data\[ico_]typ.txt under the current directory: the date line, then the rows.
-        ''' </summary>
-        Private Sub Zapis(typ As String, radky As IEnumerable(Of String))
-            Dim slozka As String = Path.Combine(Directory.GetCurrentDirectory(), "data")
-            Directory.CreateDirectory(slozka)
-            Dim nazev As String = If(String.IsNullOrEmpty(ico), "", ico & "_") & typ & ".txt"
-            Using sw As New StreamWriter(Path.Combine(slozka, nazev), False)
-                sw.WriteLine(New DateWork().GetDnesDateTime())
-                For Each r In radky
-                    sw.WriteLine(r)
-                Next
-            End Using
-        End Sub
     End Class
 End Namespace
