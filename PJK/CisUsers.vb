@@ -34,7 +34,7 @@ Namespace PJK
                 x += 108
                 AddHandler tlacitko.Click, AddressOf Tlacitko_Click
                 Controls.Add(tlacitko)
-                CancelButton = tlacitko
+                If tlacitko.DialogResult = DialogResult.Cancel Then CancelButton = tlacitko
             Next
             Controls.AddRange({LVUsers, PPole})
         End Sub

@@ -39,16 +39,19 @@ Public Class ExportTesty
             File.WriteAllText("nastav.csv", p.Formular("20", "True"))
             p.Dat("1_#dev1_%jana.dat", "prijem;1;" & Mleko & ";2;;x", "prijem;1;" & Neznamy & ";3;;x")
             Dim h = p.Spust()
+            Dim poPridani As String = Nothing
             p.NaOkno = Function(okno)
                            If Not TypeOf okno Is PJK.CisUsers Then Return False
                            NastaveniTesty.Pole(okno, 0).Text = "jana"
                            NastaveniTesty.Pole(okno, 1).Text = "Jana"
                            NastaveniTesty.Pole(okno, 2).Text = "tajne"
                            NastaveniTesty.Klikni(okno, "Přidat")
+                           poPridani = okno.DialogResult.ToString & ";" & String.Join(",", NastaveniTesty.Vsechny(okno).OfType(Of ListView).Single.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
                            NastaveniTesty.Klikni(okno, "Zavřít")
                            Return True
                        End Function
             h.BUzivatele.PerformClick()
+            Assert.Equal("None;jana", poPridani)
             NactiAZkontroluj(p, "Založení karet proběhlo v pořádku.")
             Assert.Equal({Mleko & ";2;MLEKO;1", Neznamy & ";3;" & Neznamy & ";5"}, p.Radky().Select(Function(r) String.Join(";", r.Split(";"c).Skip(1).Take(4))))
             Assert.Equal({Neznamy & ";" & Neznamy & ";HLAVNI;Prodejní"}, p.Agenda("SELECT IDS, Nazev, Sklad, CenSkup FROM SKz WHERE ID = 5"))
