@@ -316,7 +316,7 @@ Public Class Hlavni
         Me.Enabled = False
         Skl = 2
         dejLog.SaveLog(LogFileName, "Spuštěn číselník skladů - zásoby.")
-        ViewSklady.ShowDialog()
+        ViewSklady.ShowIn(P2dSklad)
         dejLog.SaveLog(LogFileName, "Ukončen číselník skladů - zásoby.")
     End Sub
     ''' <summary>

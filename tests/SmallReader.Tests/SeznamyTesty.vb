@@ -63,6 +63,8 @@ Public Class SeznamyTesty
                            End If
                            Return True
                        End Function
+            h.BSkladZ.PerformClick()
+            p.Cekej(Function() h.Enabled)
             h.BSklad.PerformClick()
             p.Cekej(Function() h.Enabled)
             Assert.Equal("DILNA", h.CBSklad.Text)
