@@ -45,24 +45,22 @@ Public Class ExportDat
         Dim uzivatel As String = ""
         Dim zakazka As String = ""
         For i As Integer = 0 To items.Length - 1 Step 1
-            ' Every segment must hold at least one character. Two underscores in a row, or one at
-            ' either end, make Substring(0, 1) throw.
-            If (items(i).Substring(0, 1) = "#") Then
+            If items(i).StartsWith("#") Then
                 zarizeni = items(i).Substring(1)
             End If
         Next
         For i As Integer = 0 To items.Length - 1 Step 1
-            If items(i).Substring(0, 1) = "$" Then
+            If items(i).StartsWith("$") Then
                 iden = items(i).Substring(1)
             End If
         Next
         For i As Integer = 0 To items.Length - 1 Step 1
-            If items(i).Substring(0, 1) = "%" Then
+            If items(i).StartsWith("%") Then
                 uzivatel = items(i).Substring(1)
             End If
         Next
         For i As Integer = 0 To items.Length - 1 Step 1
-            If items(i).Substring(0, 1) = "&" Then
+            If items(i).StartsWith("&") Then
                 zakazka = items(i).Substring(1)
             End If
         Next
@@ -88,7 +86,7 @@ Public Class ExportDat
     Private Function Dej_zakazku(nameFile As String) As String
         Dim items As String() = nameFile.Split("_"c)
         For i As Integer = 0 To items.Length - 1 Step 1
-            If items(i).Substring(0, 1) = "&" Then
+            If items(i).StartsWith("&") Then
                 Return items(i).Substring(1)
             End If
         Next
@@ -394,8 +392,8 @@ Public Class ExportDat
                         ok1 = False
                     End Try
                     ' The INI is removed after each import, so the next file of the type writes a
-                    ' fresh one.
-                    Kill(Directory.GetCurrentDirectory & "/xml/prijemka.ini")
+                    ' fresh one. It is missing when writing it failed.
+                    If File.Exists(Directory.GetCurrentDirectory & "/xml/prijemka.ini") Then Kill(Directory.GetCurrentDirectory & "/xml/prijemka.ini")
                 End If
             Next
             dejLog.SaveLog(logFile, "Konec přenosu - příjemka.")
@@ -1030,7 +1028,7 @@ Public Class ExportDat
                         chtext = chtext + "Import prodejky neproběhl: " & expr.Message
                         ok1 = False
                     End Try
-                    Kill(Directory.GetCurrentDirectory & "/xml/prodejka.ini")
+                    If File.Exists(Directory.GetCurrentDirectory & "/xml/prodejka.ini") Then Kill(Directory.GetCurrentDirectory & "/xml/prodejka.ini")
                 End If
             Next
             dejLog.SaveLog(logFile, "Konec přenosu - prodejka.")
@@ -1729,7 +1727,10 @@ Public Class ExportDat
                     Next
                 Catch ex As Exception
                     dejLog.SaveLogChyba(.LogFileName, ex.Message)
+                    If Not (Hlavni.newFile) Then progress.Close()
                     messPJ.ShowIn("Chyba", "Nahlášena chyba: " & ex.Message)
+                    Hlavni.Enabled = True
+                    Hlavni.Activate()
                     Exit Sub
                 End Try
                 ' Only indices 0 to 23 are filled. DoWork reads exactly these.

@@ -293,7 +293,7 @@ Public Class Hlavni
 
         If IsNothing(P2dZakaz) = False Then
             If P2dZakaz.getlength(1) > 0 Then
-                If ChBZak.Checked Then CBZak.Items.Clear()
+                CBZak.Items.Clear()
                 For i As Integer = 0 To P2dZakaz.getlength(1) - 1 Step 1
                     If P2dZakaz(1, i) <> "" Then CBZak.Items.Add(P2dZakaz(1, i))
                 Next

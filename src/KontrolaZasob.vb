@@ -116,7 +116,7 @@ Public Class KontrolaZasob
                 kontrXml.DejIni(fileName, rowPoh.database)
 
                 chyba = kontrXml.VolejPohodu(fileName, rowPoh.pathPohoda, rowPoh.nameUziv, rowPoh.passUziv, False)
-                If Not String.IsNullOrEmpty(chyba) Then chyba = kontrXml.KontrolaXml(fileNameRes)
+                If String.IsNullOrEmpty(chyba) Then chyba = kontrXml.KontrolaXml(fileNameRes)
                 dejLog.SaveLog(LogFileName, "Dokončeno načtení z Pohody dle XML.")
             End If
 
@@ -134,7 +134,9 @@ Public Class KontrolaZasob
             Dim listZas As New List(Of RadekIdSkl)
             dejLog.SaveLog(LogFileName, "Zahájeno zpracování načtených dat.")
 
-            doc.Load(fileNameRes)
+            ' The response is read only when Pohoda was called and answered without an error, so
+            ' no response left by an earlier check is used.
+            If zahajit And String.IsNullOrEmpty(chyba) Then doc.Load(fileNameRes)
             Dim Root As XmlNode = doc.DocumentElement
             If Not IsNothing(Root) Then
 
@@ -162,10 +164,10 @@ Public Class KontrolaZasob
                 End If
             End If
 
-            ' Matching takes the warehouse from column 7 for every row type. If column 7 is empty,
-            ' the selected warehouse is used.
+            ' Matching takes the same warehouse as the request: column 7 for "prevod" rows that
+            ' have one, otherwise the selected warehouse.
             For i = 0 To p2d.Count - 1
-                Dim sklZdj As String = p2d(i)(7)
+                Dim sklZdj As String = GetSklZdroj(p2d(i))
                 Dim sklZburr As String
                 If Not sklZdj.Equals(String.Empty) Then sklZburr = sklZdj Else sklZburr = sklad
                 GetRowSkl(p2d, listZas, i, sklZburr, kontSklBool)

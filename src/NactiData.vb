@@ -22,7 +22,7 @@ Public Class NactiData
             Dim x = System.IO.Directory.GetFiles(path).GetValue(i)
             Dim x1 As String = CStr(x)
             Dim name As String = IO.Path.GetFileName(x1)
-            If name.Contains(subStr) Then spFile.Add(name)
+            If name.ToLower.Contains(subStr) Then spFile.Add(name)
         Next
         Return spFile
     End Function
@@ -34,7 +34,7 @@ Public Class NactiData
         nazev = IO.Path.GetFileName(nazev)
         If selFile = nazev Or selFile = "vse" Then
 
-            If nazev.Contains(".dat") Then
+            If nazev.ToLower.Contains(".dat") Then
                 dejLog.SaveLog(Hlavni.LogFileName, "Přenos souboru " & selFile & " z " & folderOdkud & " do " & folderKam)
                 Dim odkud As String = CStr(System.IO.Directory.GetFiles(folderOdkud).GetValue(poradi))
                 ' folderKam needs no trailing separator: a source named "a.dat" becomes
@@ -156,6 +156,8 @@ Public Class NactiData
             Catch ex As Exception
                 dejLog.SaveLogChyba(.LogFileName, ex.Message)
                 messPJ.ShowIn("Chyba", "Nahlášena chyba: " + ex.Message)
+                .Enabled = True
+                .Activate()
             End Try
         End With
     End Sub

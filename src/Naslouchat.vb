@@ -20,8 +20,8 @@ Public Class Naslouchat
 
     ''' <summary>
     ''' Only ever sets the flags to True. Clearing them is left to Load and BKonec_Click. Matching
-    ''' is by substring, so a name like "a.data" also counts as ".dat". An exception is logged and
-    ''' shown, and polling carries on.
+    ''' is by substring, so a name like "a.data" also counts as ".dat". An exception is logged,
+    ''' ends the polling and is shown on the form's thread.
     ''' </summary>
     Private Sub SeeFile(pathData As String)
         If pathData <> "" Then
@@ -40,7 +40,8 @@ Public Class Naslouchat
                 Next
             Catch ex As Exception
                 dejLog.SaveLogChyba(logFileName, ex.Message)
-                messPJ.ShowIn("Chyba", "Nahlášena chyba: " + ex.Message)
+                konec = True
+                BeginInvoke(Sub() messPJ.ShowIn("Chyba", "Nahlášena chyba: " + ex.Message))
             End Try
         End If
     End Sub
@@ -60,7 +61,8 @@ Public Class Naslouchat
             start = DateTime.Now
             System.Threading.Thread.Sleep(100)
             If fontSizek > 2 Then
-                LSledovat.Font = New Font("Microsoft Sans Serif", fontSize, FontStyle.Underline Or FontStyle.Bold)
+                Dim pismo As New Font("Microsoft Sans Serif", fontSize, FontStyle.Underline Or FontStyle.Bold)
+                BeginInvoke(Sub() LSledovat.Font = pismo)
                 If Naraste Then
                     fontSize += 1
                 Else
@@ -162,12 +164,12 @@ Public Class Naslouchat
     End Sub
 
     ''' <summary>
-    ''' The target is relative to the current directory and prefixed with the day stamp. File.Move
-    ''' throws if that name already exists, for example when the same file name arrives twice on one
-    ''' day.
+    ''' The target is relative to the current directory and prefixed with the day stamp. An older
+    ''' copy of the same name is replaced, because File.Move throws if the target exists.
     ''' </summary>
     Private Sub MoveToArchiv(fil As String, pomName As String)
         Dim pomnam As String = Directory.GetCurrentDirectory + "/Import/Archiv/" + dWork.GetDnesStamp + "_" + pomName
+        If File.Exists(pomnam) Then File.Delete(pomnam)
         File.Move(fil, pomnam)
     End Sub
 
@@ -209,7 +211,7 @@ Public Class Naslouchat
 
     ''' <summary>
     ''' Only the first request file of each type is handled per pass, because its checkbox is then
-    ''' set. Other files of the same type, and files of unknown types, stay in the folder.
+    ''' set. Other files of the same type stay in the folder; files of unknown types are archived.
     ''' ResetParamImportu must run first so the checkboxes start cleared.
     ''' </summary>
     Public Sub AddAllPozDoc()
@@ -224,34 +226,37 @@ Public Class Naslouchat
                     Dim pomfil As String = fil
                     pomfil = Path.GetFileName(pomfil)
                     If pomfil.ToLower.Contains(".poz") Then
-                        If pomfil.Contains("_zasoby.poz") And Not .ChBZasoby.Checked Then
+                        If pomfil.ToLower.Contains("_zasoby.poz") And Not .ChBZasoby.Checked Then
                             .ChBZasoby.Checked = True
                             .CBZasSkl.Text = GetSklad(fil)
                             Call AddNazZar(pomfil, "zasoby")
                             Call MoveToArchiv(fil, pomfil)
                         End If
-                        If pomfil.Contains("_sklady.poz") And Not .ChBSkl.Checked Then
+                        If pomfil.ToLower.Contains("_sklady.poz") And Not .ChBSkl.Checked Then
                             .ChBSkl.Checked = True
                             Call AddNazZar(pomfil, "sklady")
                             Call MoveToArchiv(fil, pomfil)
                         End If
-                        If pomfil.Contains("_servisy.poz") And Not .ChBServ.Checked Then
+                        If pomfil.ToLower.Contains("_servisy.poz") And Not .ChBServ.Checked Then
                             .ChBServ.Checked = True
                             Call AddNazZar(pomfil, "servisy")
                             Call MoveToArchiv(fil, pomfil)
                         End If
-                        If pomfil.Contains("_objp.poz") And Not .ChBObj.Checked Then
+                        If pomfil.ToLower.Contains("_objp.poz") And Not .ChBObj.Checked Then
                             .ChBObj.Checked = True
                             .ChBObjVyrizene.Checked = GetFileParam(fil, "Vyrizene:Ano")
                             Call AddNazZar(pomfil, "objp")
                             Call MoveToArchiv(fil, pomfil)
                         End If
-                        If pomfil.Contains("_zakazky.poz") And Not .ChBZak.Checked Then
+                        If pomfil.ToLower.Contains("_zakazky.poz") And Not .ChBZak.Checked Then
                             .ChBZak.Checked = True
                             .ChbZakUzav.Checked = GetFileParam(fil, "Uzavrene:Ano")
                             Call AddNazZar(pomfil, "zakazky")
                             Call MoveToArchiv(fil, pomfil)
                         End If
+                        ' A request of an unknown type is archived unhandled, so that it does not
+                        ' start the handling again and again.
+                        If Not {"_zasoby.poz", "_sklady.poz", "_servisy.poz", "_objp.poz", "_zakazky.poz"}.Any(Function(t) pomfil.ToLower.Contains(t)) Then Call MoveToArchiv(fil, pomfil)
                     End If
                 Next
             End If

@@ -27,6 +27,7 @@ Public Class RecoveryFile
             dejLog.SaveLog(.LogFileName, "Spuštěn výběr souboru.")
 
             vf.ShowDialog()
+            vf.Dispose()
 
             If .selFile <> "" Then
 

@@ -93,7 +93,7 @@ Public Class ViewFile
         Dim dat As String = ""
         ' If several segments carry the same marker, the last one wins.
         For i As Integer = 0 To nfSplited.Length - 1 Step 1
-            If nfSplited(i).Substring(0, 1) = "#" Then
+            If nfSplited(i).StartsWith("#") Then
                 dat = nfSplited(i).Substring(1)
             End If
         Next
@@ -102,7 +102,7 @@ Public Class ViewFile
 
         Dim dev As String = ""
         For i As Integer = 0 To nfSplited.Length - 1 Step 1
-            If nfSplited(i).Substring(0, 1) = "$" Then
+            If nfSplited(i).StartsWith("$") Then
                 dev = nfSplited(i).Substring(1)
             End If
         Next
@@ -111,7 +111,7 @@ Public Class ViewFile
 
         Dim dete As String = ""
         For i As Integer = 0 To nfSplited.Length - 1 Step 1
-            If nfSplited(i).Substring(0, 1) = "%" Then
+            If nfSplited(i).StartsWith("%") Then
                 dete = nfSplited(i).Substring(1)
             End If
         Next

@@ -24,6 +24,12 @@ Public Class DataTesty
             Assert.Equal(2, archiv.Count)
             Assert.All(archiv, Sub(f) Assert.Matches("^\d{14}_\d{14}_#dev\d", f))
             Assert.True(h.BKontrData.Enabled)
+            ' A file that cannot be moved into Import is reported and the window is usable again.
+            p.Dat(Dev2, "prijem;1;8590001000011;2;;x")
+            Directory.CreateDirectory(Path.Combine("Import", Dev2))
+            h.BNacteniDat.PerformClick()
+            Assert.Contains(p.Zpravy, Function(z) z.StartsWith("Chyba: Nahlášena chyba"))
+            Assert.True(h.Enabled)
         End Using
     End Sub
 
@@ -52,7 +58,7 @@ Public Class DataTesty
     Public Sub VyberSouboru_RadiKazdySloupecAHledaZarizeni()
         Using p As New Prostredi
             p.Spust()
-            Dim vf As New SmallReader.ViewFile(New List(Of String) From {Dev1, Dev2, "20261216080000_#abc_$S001.dat"}, True)
+            Dim vf As New SmallReader.ViewFile(New List(Of String) From {Dev1, Dev2, "20261216080000_#abc__$S001.dat"}, True)
             vf.Show()
             Dim klik = GetType(ListView).GetMethod("OnColumnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             Dim sloupec = Function(n As Integer) vf.LVFile.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(n).Text).ToList

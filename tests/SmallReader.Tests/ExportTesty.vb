@@ -24,12 +24,25 @@ Public Class ExportTesty
     <Fact>
     Public Sub KontrolaDat_DoplniZnameEanJenZeZvolenehoSkladu()
         Using p As New Prostredi
-            File.WriteAllText("nastav.csv", p.Formular("2", "DILNA", "3", "True"))
-            p.Dat("1_#dev1.dat", "prijem;1;" & Mleko & ";1;;x", "prijem;1;" & Olej & ";2;;x", "prijem;1;" & Neznamy & ";3;;x")
+            File.WriteAllText("nastav.csv", p.Formular("2", "DILNA", "3", "True", "22", "True"))
+            ' Rows without an EAN ask Pohoda for nothing.
+            p.Dat("0_#dev1.dat", "prijem;1;;1;;x")
             p.Spust()
             NactiAZkontroluj(p, "U některé položky není doplněno Id.")
-            Assert.Equal({";;", "OLEJ;3;Olej motorový 5W-30", ";;"}, p.Radky().Select(Function(r) String.Join(";", r.Split(";"c).Skip(3).Take(3))))
+            p.Hlavni.LVData.Items.Clear()
+            p.Zpravy.Clear()
+            ' A non-transfer row's store in column 7 does not take part in the match.
+            p.Dat("1_#dev1.dat", "prijem;1;" & Mleko & ";1;;x", "prijem;1;" & Olej & ";2;;x", "prijem;1;" & Neznamy & ";3;;x", "vydej;1;" & Olej & ";1;;x;HLAVNI;")
+            NactiAZkontroluj(p, "U některé položky není doplněno Id.")
+            Assert.Equal({";;", "OLEJ;3;Olej motorový 5W-30", ";;", "OLEJ;3;Olej motorový 5W-30"}, p.Radky().Select(Function(r) String.Join(";", r.Split(";"c).Skip(3).Take(3))))
             Assert.False(p.Hlavni.BExpData.Enabled And Not p.Hlavni.Enabled)
+            ' Without Pohoda the response of the previous check is not used.
+            p.Hlavni.LVData.Items.Clear()
+            p.Zpravy.Clear()
+            p.Hlavni.RowPoh.pathPohoda = p.Slozka
+            p.Dat("2_#dev1.dat", "prijem;1;" & Olej & ";2;;x")
+            NactiAZkontroluj(p, "U některé položky není doplněno Id.")
+            Assert.Equal({";;"}, p.Radky().Select(Function(r) String.Join(";", r.Split(";"c).Skip(3).Take(3))))
         End Using
     End Sub
 
@@ -70,7 +83,7 @@ Public Class ExportTesty
             h.BImpAPripDat.PerformClick()
             p.CekejNaZpravu("Načtení dokončeno.")
             h.CBAdr.Text = "Dvořák a syn"
-            p.Dat("1_#dev1.dat", "vydej;1;" & Mleko & ";1;;x", "inventura;1;" & Mleko & ";7;;x", "objednavka;1;" & Mleko & ";4;;x",
+            p.Dat("1__#dev1.dat", "vydej;1;" & Mleko & ";1;;x", "inventura;1;" & Mleko & ";7;;x", "objednavka;1;" & Mleko & ";4;;x",
                   "prodej;1;" & Mleko & ";2;;x", "prevod;1;" & Olej & ";1;;x;DILNA;")
             NactiAZkontroluj(p, "Založení karet proběhlo v pořádku.")
             Exportuj(p, "Import do SW Pohoda dokončen.")
@@ -105,6 +118,13 @@ Public Class ExportTesty
             Assert.Equal({"1;3;Olej motorový 5W-30;OLEJ;l;2;200;2;400;40;1"}, p.Agenda("SELECT RefAg, RefSKz, SText, Kod, MJ, Mnozstvi, KcJedn, RelSzDPH, Kc, KcDPH, OrderFld FROM Servpol WHERE RefAg = 1"))
             Assert.Equal({"400;40;440"}, p.Agenda("SELECT Kc2, KcDPH2, KcCelkem FROM Serv WHERE Cislo = 'S001'"))
             Assert.Equal({"2;2"}, p.Agenda("SELECT Servis, (SELECT Servis FROM SKzBuf WHERE RefSKz = 3) FROM SKz WHERE ID = 3"))
+            ' A receipt that cannot be written stops neither the export nor the service items.
+            p.Zpravy.Clear()
+            p.Dat("3_#dev1_$S001_b.dat", "prijem;1;" & Mleko & ";1;;x", "servis;1;" & Mleko & ";1;;x")
+            NactiAZkontroluj(p, "Založení karet proběhlo v pořádku.")
+            Directory.Delete("xml", True)
+            Exportuj(p, "Import příjemky neproběhl:")
+            Assert.Equal({"1;1"}, p.Agenda("SELECT RefAg, Mnozstvi FROM Servpol WHERE RefSKz = 1"))
         End Using
     End Sub
 End Class

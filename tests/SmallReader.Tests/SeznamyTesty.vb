@@ -124,29 +124,51 @@ Public Class SeznamyTesty
         Using p As New Prostredi
             p.Dat("1_#dev1.dat", "prijem;1;8590001000011;2;;x")
             p.Dat("dev7_zasoby.poz", "Sklad:DILNA")
+            p.Dat("DEV8_SKLADY.POZ", "")
+            p.Dat("dev9_neznamy.poz", "")
             Dim h = p.Spust()
+            Control.CheckForIllegalCrossThreadCalls = True
             Dim seznam As String = Path.Combine(p.Sdilena, "Data", "dev7_zasoby.txt")
             Dim konec As Boolean = False
+            Dim limit As Date = Date.Now.AddSeconds(120)
             p.NaOkno = Function(okno)
                            Dim nasl = TryCast(okno, SmallReader.Naslouchat)
                            If nasl Is Nothing Then Return False
-                           If File.Exists(seznam) AndAlso p.Agenda("SELECT ID FROM Doklady").Count > 0 Then
+                           If (File.Exists(seznam) AndAlso p.Agenda("SELECT ID FROM Doklady").Count > 0) OrElse Date.Now > limit Then
                                nasl.BKonec.PerformClick()
                                konec = True
                            End If
                            Return True
                        End Function
-            h.BNaslouchat.PerformClick()
-            p.Cekej(Function() konec, 120)
+            Try
+                h.BNaslouchat.PerformClick()
+                p.Cekej(Function() konec, 120)
+            Finally
+                Control.CheckForIllegalCrossThreadCalls = False
+            End Try
             Dim radky = File.ReadAllLines(seznam)
             Assert.EndsWith(" - dev7", radky(0))
             Assert.Contains(radky, Function(r) r.Contains("OLEJ"))
             Assert.DoesNotContain(radky, Function(r) r.Contains("MLEKO"))
             Assert.Equal({"prijemka"}, p.Agenda("SELECT Typ FROM Doklady"))
             Assert.Single(Directory.GetFiles("Import/Archiv", "*_dev7_zasoby.poz"))
+            Assert.True(File.Exists(Path.Combine(p.Sdilena, "Data", "DEV8_sklady.txt")))
+            Assert.Empty(Directory.GetFiles(Path.Combine(p.Sdilena, "Data")).Where(Function(f) f.ToLower.EndsWith(".poz")))
             Assert.False(h.ChBAutomat.Checked)
             Assert.True(h.ChBAdresy.Checked)
             Assert.DoesNotContain(p.Zpravy, Function(z) z.StartsWith("Chyba") Or z.StartsWith("Výjimka"))
+            ' A shared folder that cannot be read ends the listening with one message.
+            h.TBDBPath.Text = Path.Combine(p.Slozka, "chybi")
+            p.Pumpuj(500)
+            Dim zacatek As Date = Date.Now
+            p.NaOkno = Function(okno)
+                           Dim nasl = TryCast(okno, SmallReader.Naslouchat)
+                           If nasl Is Nothing Then Return False
+                           If Date.Now > zacatek.AddSeconds(5) Then nasl.BKonec.PerformClick()
+                           Return True
+                       End Function
+            h.BNaslouchat.PerformClick()
+            Assert.Single(p.Zpravy, Function(z) z.StartsWith("Chyba: Nahlášena chyba"))
         End Using
     End Sub
 End Class
