@@ -19,11 +19,11 @@ Public Class ExportDat
     Private ReadOnly messPJ As New PJK.MessagePJ
     Private ReadOnly dejLog As New PJK.DejLog
     ''' <summary>
-    ''' chtext and ok1 carry the run's outcome from the worker to the completion handler. ok1 goes
+    ''' chtext and exportOk carry the run's outcome from the worker to the completion handler. exportOk goes
     ''' False on the first XML section failure.
     ''' </summary>
     Private chtext As String = ""
-    Private ok1 As Boolean = True
+    Private exportOk As Boolean = True
     Private prijem As String
     Private vydej As String
     Private objed As String
@@ -171,7 +171,7 @@ Public Class ExportDat
     ''' <summary>
     ''' Runs on the worker thread and reads only the values copied into e.Argument, never the form's
     ''' controls. Sections run in a fixed order: receipts, issues, inventory, orders, sales,
-    ''' transfers, service. Each section after the first runs only while ok1 is still True.
+    ''' transfers, service. Each section after the first runs only while exportOk is still True.
     ''' </summary>
     Private Sub BGW1_DoWork(sender As Object, e As DoWorkEventArgs) Handles BGW1.DoWork
         ''''Kontrola - které konvertory se spustí
@@ -342,11 +342,11 @@ Public Class ExportDat
                         dejLog.SaveLog(logFile, "Vytvořen INI soubor.")
                     Catch expr As System.Exception
                         dejLog.SaveLogChyba(logFile, expr.Message)
-                        ' chtext collects all failure messages for the completion handler. ok1 =
+                        ' chtext collects all failure messages for the completion handler. exportOk =
                         ' False stops the sections that follow but not the remaining files of this
                         ' type.
                         chtext = chtext + "Import příjemky neproběhl: " & expr.Message
-                        ok1 = False
+                        exportOk = False
                     End Try
                     Try
                         ' Credentials can come from the file name. When GetLoginPass returns
@@ -381,7 +381,7 @@ Public Class ExportDat
                         If pohodaReportErr <> "" Then
                             dejLog.SaveLogChyba(logFile, pohodaReportErr)
                             chtext = chtext + "Import příjemky neproběhl: " & pohodaReportErr
-                            ok1 = False
+                            exportOk = False
 
                         Else
                             dejLog.SaveLog(logFile, "Soubor odeslán.")
@@ -389,7 +389,7 @@ Public Class ExportDat
                     Catch expr As System.Exception
                         dejLog.SaveLogChyba(logFile, expr.Message)
                         chtext = chtext + "Import příjemky neproběhl: " & expr.Message
-                        ok1 = False
+                        exportOk = False
                     End Try
                     ' The INI is removed after each import, so the next file of the type writes a
                     ' fresh one. It is missing when writing it failed.
@@ -401,7 +401,7 @@ Public Class ExportDat
         '**********************************************************************************************************************************************************
         '*********************************************************************  VÝDEJKA  **************************************************************************
         '**********************************************************************************************************************************************************
-        If (cDat(1)) And (ok1) Then
+        If (cDat(1)) And (exportOk) Then
             dejLog.SaveLog(logFile, "Odeslání dat - výdejka.")
             For i = 0 To pole2.getlength(1) - 1 Step 1
                 If pole2(0, i) = vydej Then
@@ -510,7 +510,7 @@ Public Class ExportDat
                     Catch expr As System.Exception
                         dejLog.SaveLogChyba(logFile, expr.Message)
                         chtext = chtext + "Import výdejky neproběhl: " & expr.Message
-                        ok1 = False
+                        exportOk = False
                     End Try
                     Try
                         Dim login As List(Of String) = userFunction.GetLoginPass(pole2(1, i).split("_"))
@@ -537,14 +537,14 @@ Public Class ExportDat
                         If pohodaReportErr <> "" Then
                             dejLog.SaveLogChyba(logFile, pohodaReportErr)
                             chtext = chtext + "Import výdejky neproběhl: " & pohodaReportErr
-                            ok1 = False
+                            exportOk = False
                         Else
                             dejLog.SaveLog(logFile, "Soubor odeslán.")
                         End If
                     Catch expr As System.Exception
                         dejLog.SaveLogChyba(logFile, expr.Message)
                         chtext = chtext + "Import výdejky neproběhl: " & expr.Message
-                        ok1 = False
+                        exportOk = False
                     End Try
                 End If
             Next
@@ -553,7 +553,7 @@ Public Class ExportDat
         '**********************************************************************************************************************************************************
         '*********************************************************************  INVENTURA  ************************************************************************
         '**********************************************************************************************************************************************************
-        If (cDat(2)) And (ok1) Then
+        If (cDat(2)) And (exportOk) Then
             dejLog.SaveLog(logFile, "Odeslání dat - inventura.")
             For i = 0 To pole2.getlength(1) - 1 Step 1
                 If pole2(0, i) = inven Then
@@ -670,7 +670,7 @@ Public Class ExportDat
                     Catch expr As System.Exception
                         dejLog.SaveLogChyba(logFile, expr.Message)
                         chtext = chtext + "Import Inventurního seznamu neproběhl: " & expr.Message
-                        ok1 = False
+                        exportOk = False
                     End Try
                     Try
                         Dim login As List(Of String) = userFunction.GetLoginPass(pole2(1, i).split("_"))
@@ -697,14 +697,14 @@ Public Class ExportDat
                         If pohodaReportErr <> "" Then
                             dejLog.SaveLogChyba(logFile, pohodaReportErr)
                             chtext = chtext + "Import Inventurního seznamu neproběhl: " & pohodaReportErr
-                            ok1 = False
+                            exportOk = False
                         Else
                             dejLog.SaveLog(logFile, "Soubor odeslán.")
                         End If
                     Catch expr As System.Exception
                         dejLog.SaveLogChyba(logFile, expr.Message)
                         chtext = chtext + "Import Inventurního seznamu neproběhl: " & expr.Message
-                        ok1 = False
+                        exportOk = False
                     End Try
                 End If
             Next
@@ -713,9 +713,9 @@ Public Class ExportDat
         '**********************************************************************************************************************************************************
         '*********************************************************************  OBJEDNÁVKA  ***********************************************************************
         '**********************************************************************************************************************************************************
-        If (cDat(3)) And (ok1) Then
+        If (cDat(3)) And (exportOk) Then
             ' Orders require an address. Without one, the whole order section is skipped and
-            ' explained in chtext. ok1 stays True, so later sections still run.
+            ' explained in chtext. exportOk stays True, so later sections still run.
             If (sAdr = "") Then
                 chtext = chtext &
                     "V převáděných dokladech byla minimálně jedna objednávka a nebyla zvolena adresa." &
@@ -766,7 +766,7 @@ Public Class ExportDat
                                     writer.WriteEndElement() 'partnerIdentity
                                 Else
                                     chtext = chtext + "Import objednávky neproběhl: adresa je prázdná nebo nebyla nalezena (Objednávka adresu vyžaduje)."
-                                    ok1 = False
+                                    exportOk = False
                                 End If
                                 If (st <> "") Then
                                     writer.WriteStartElement("ord", "centre", Nothing) 'centre
@@ -834,7 +834,7 @@ Public Class ExportDat
                         Catch expr As System.Exception
                             dejLog.SaveLogChyba(logFile, expr.Message)
                             chtext = chtext + "Import objednávky neproběhl: " & expr.Message
-                            ok1 = False
+                            exportOk = False
                         End Try
                         Try
                             Dim login As List(Of String) = userFunction.GetLoginPass(pole2(1, i).split("_"))
@@ -861,14 +861,14 @@ Public Class ExportDat
                             If pohodaReportErr <> "" Then
                                 dejLog.SaveLogChyba(logFile, pohodaReportErr)
                                 chtext = chtext + "Import objednávky neproběhl: " & pohodaReportErr
-                                ok1 = False
+                                exportOk = False
                             Else
                                 dejLog.SaveLog(logFile, "Soubor odeslán.")
                             End If
                         Catch expr As System.Exception
                             dejLog.SaveLogChyba(logFile, expr.Message)
                             chtext = chtext + "Import objednávky neproběhl: " & expr.Message
-                            ok1 = False
+                            exportOk = False
                         End Try
                     End If
                 Next
@@ -878,7 +878,7 @@ Public Class ExportDat
         '**********************************************************************************************************************************************************
         '*********************************************************************  PRODEJKA  *************************************************************************
         '**********************************************************************************************************************************************************
-        If (cDat(4)) And (ok1) Then
+        If (cDat(4)) And (exportOk) Then
             dejLog.SaveLog(logFile, "Odeslání dat - prodejka.")
             For i = 0 To pole2.getlength(1) - 1 Step 1
                 If pole2(0, i) = prodej Then
@@ -993,7 +993,7 @@ Public Class ExportDat
                     Catch expr As System.Exception
                         dejLog.SaveLogChyba(logFile, expr.Message)
                         chtext = chtext + "Import prodejky neproběhl: " & expr.Message
-                        ok1 = False
+                        exportOk = False
                     End Try
                     Try
                         Dim login As List(Of String) = userFunction.GetLoginPass(pole2(1, i).split("_"))
@@ -1019,14 +1019,14 @@ Public Class ExportDat
                         If pohodaReportErr <> "" Then
                             dejLog.SaveLogChyba(logFile, pohodaReportErr)
                             chtext = chtext + "Import prodejky neproběhl: " & pohodaReportErr
-                            ok1 = False
+                            exportOk = False
                         Else
                             dejLog.SaveLog(logFile, "Soubor odeslán.")
                         End If
                     Catch expr As System.Exception
                         dejLog.SaveLogChyba(logFile, expr.Message)
                         chtext = chtext + "Import prodejky neproběhl: " & expr.Message
-                        ok1 = False
+                        exportOk = False
                     End Try
                     If File.Exists(Directory.GetCurrentDirectory & "/xml/prodejka.ini") Then Kill(Directory.GetCurrentDirectory & "/xml/prodejka.ini")
                 End If
@@ -1036,7 +1036,7 @@ Public Class ExportDat
         '**********************************************************************************************************************************************************
         '*********************************************************************  PŘEVODKA  *************************************************************************
         '**********************************************************************************************************************************************************
-        If (cDat(5)) And (ok1) Then
+        If (cDat(5)) And (exportOk) Then
             dejLog.SaveLog(logFile, "Odeslání dat - převodka.")
             For i = 0 To pole2.getlength(1) - 1 Step 1
                 If pole2(0, i) = prevod Then
@@ -1155,7 +1155,7 @@ Public Class ExportDat
                     Catch expr As System.Exception
                         dejLog.SaveLogChyba(logFile, expr.Message)
                         chtext = chtext + "Import převodky neproběhl: " & expr.Message
-                        ok1 = False
+                        exportOk = False
                     End Try
                     Try
                         Dim login As List(Of String) = userFunction.GetLoginPass(pole2(1, i).split("_"))
@@ -1182,14 +1182,14 @@ Public Class ExportDat
                         If pohodaReportErr <> "" Then
                             dejLog.SaveLogChyba(logFile, pohodaReportErr)
                             chtext = chtext + "Import převodky neproběhl: " & pohodaReportErr
-                            ok1 = False
+                            exportOk = False
                         Else
                             dejLog.SaveLog(logFile, "Soubor odeslán.")
                         End If
                     Catch expr As System.Exception
                         dejLog.SaveLogChyba(logFile, expr.Message)
                         chtext = chtext + "Import převodky neproběhl: " & expr.Message
-                        ok1 = False
+                        exportOk = False
                     End Try
                 End If
             Next
@@ -1206,9 +1206,9 @@ Public Class ExportDat
                 dejLog.SaveLog(logFile, "Odeslání dat - servis.")
                 For i = 0 To pole2.getlength(1) - 1 Step 1
                     If pole2(0, i) = servis Then
-                        Dim avac As String = ""
+                        Dim prikaz As String = ""
                         Try
-                            Dim Databaze As String = "Servpol"
+                            Dim Tabulka As String = "Servpol"
                             ' The connection targets the same database name that the XML imports
                             ' write into their INI files.
                             Dim sqlString As String = sqlWorker.GetSqlLogin(sqlServ, sqlUser, sqlHeslo, database, sqlMicrosoft)
@@ -1217,7 +1217,7 @@ Public Class ExportDat
                             ' One connection per service file, opened before its rows and closed
                             ' after the last one.
                             spojeni.Open()
-                            Dim readerAvacio As SqlDataReader
+                            Dim sqlReader As SqlDataReader
                             Dim Kc0 As Double = 0
                             Dim Kc1 As Double = 0
                             Dim KcDPH1 As Double = 0
@@ -1273,32 +1273,32 @@ Public Class ExportDat
                                         "[KcDPH3] " &
                                         "FROM [Serv] WHERE [Cislo] = @Cislo "
                                     AddParam(PSqlC, "@Cislo", ServIden)
-                                    ' avac always holds the text of the statement about to run, so
+                                    ' prikaz always holds the text of the statement about to run, so
                                     ' the Catch can say which statement failed.
-                                    avac = PSqlC.CommandText
-                                    readerAvacio = PSqlC.ExecuteReader
-                                    readerAvacio.Read()
+                                    prikaz = PSqlC.CommandText
+                                    sqlReader = PSqlC.ExecuteReader
+                                    sqlReader.Read()
                                     ' HasRows is checked after Read. When the service is missing,
                                     ' IdSKz stays empty and the totals keep their zero start
                                     ' values.
-                                    If readerAvacio.HasRows Then
-                                        IdSKz = sqlWorker.GetValueSql("ID", readerAvacio)
-                                        Kc0 = CType(sqlWorker.GetValueSql("Kc0", readerAvacio), Double)
+                                    If sqlReader.HasRows Then
+                                        IdSKz = sqlWorker.GetValueSql("ID", sqlReader)
+                                        Kc0 = sqlWorker.GetValueSql("Kc0", sqlReader)
                                         If IsNothing(Kc0) Then Kc0 = 0
-                                        Kc1 = CType(sqlWorker.GetValueSql("Kc1", readerAvacio), Double)
+                                        Kc1 = sqlWorker.GetValueSql("Kc1", sqlReader)
                                         If IsNothing(Kc1) Then Kc1 = 0
-                                        KcDPH1 = CType(sqlWorker.GetValueSql("KcDph1", readerAvacio), Double)
+                                        KcDPH1 = sqlWorker.GetValueSql("KcDph1", sqlReader)
                                         If IsNothing(KcDPH1) Then KcDPH1 = 0
-                                        Kc2 = CType(sqlWorker.GetValueSql("Kc2", readerAvacio), Double)
+                                        Kc2 = sqlWorker.GetValueSql("Kc2", sqlReader)
                                         If IsNothing(Kc2) Then Kc2 = 0
-                                        KcDPH2 = CType(sqlWorker.GetValueSql("KcDph2", readerAvacio), Double)
+                                        KcDPH2 = sqlWorker.GetValueSql("KcDph2", sqlReader)
                                         If IsNothing(KcDPH2) Then KcDPH2 = 0
-                                        Kc3 = CType(sqlWorker.GetValueSql("Kc3", readerAvacio), Double)
+                                        Kc3 = sqlWorker.GetValueSql("Kc3", sqlReader)
                                         If IsNothing(Kc3) Then Kc3 = 0
-                                        KcDPH3 = CType(sqlWorker.GetValueSql("KcDph3", readerAvacio), Double)
+                                        KcDPH3 = sqlWorker.GetValueSql("KcDph3", sqlReader)
                                         If IsNothing(KcDPH3) Then KcDPH3 = 0
                                     End If
-                                    readerAvacio.Close()
+                                    sqlReader.Close()
                                     ' A missing service throws. This abandons the remaining rows
                                     ' of this file, and the Catch below reports the last SQL text.
                                     ' Rows already inserted for the file stay in the database.
@@ -1312,7 +1312,7 @@ Public Class ExportDat
                                     PSqlC.Parameters.Clear()
                                     PSqlC.CommandText = "SELECT MAX(OrderFld) FROM [Servpol] WHERE [RefAg] = @RefAg "
                                     AddParam(PSqlC, "@RefAg", IdSKz)
-                                    avac = PSqlC.CommandText
+                                    prikaz = PSqlC.CommandText
                                     Dim OrderFld
                                     OrderFld = PSqlC.ExecuteScalar()
                                     ' MAX over no rows returns DBNull, so the first item of a
@@ -1336,38 +1336,38 @@ Public Class ExportDat
                                         "[ProdejDPH] " &
                                         "FROM [SKz] WHERE [ID] = @ID "
                                     AddParam(PSqlC, "@ID", pole1(4, r))
-                                    avac = PSqlC.CommandText
-                                    readerAvacio = PSqlC.ExecuteReader
-                                    readerAvacio.Read()
+                                    prikaz = PSqlC.CommandText
+                                    sqlReader = PSqlC.ExecuteReader
+                                    sqlReader.Read()
                                     ' When no stock card matches pole1(4, r), the name, code,
                                     ' unit, VAT relation and amounts all stay empty strings. The
                                     ' row is still inserted with them.
-                                    If readerAvacio.HasRows Then
-                                        SklText = sqlWorker.GetValueSql("Nazev", readerAvacio)
+                                    If sqlReader.HasRows Then
+                                        SklText = sqlWorker.GetValueSql("Nazev", sqlReader)
                                         ' A short text scanned on the handheld (column 9) takes
                                         ' precedence over the SText from the stock card.
-                                        If SklShText = "" Then SklShText = sqlWorker.GetValueSql("SText", readerAvacio)
-                                        SklIds = sqlWorker.GetValueSql("IDS", readerAvacio)
-                                        RelSzVC = sqlWorker.GetValueSql("RelSKzVC", readerAvacio)
-                                        MJ = sqlWorker.GetValueSql("MJ", readerAvacio)
-                                        KcJedn = GetKcJedn(sqlWorker.GetValueSql("ProdejKc", readerAvacio))
-                                        RelSzDPH = sqlWorker.GetValueSql("RelDPHp", readerAvacio)
+                                        If SklShText = "" Then SklShText = sqlWorker.GetValueSql("SText", sqlReader)
+                                        SklIds = sqlWorker.GetValueSql("IDS", sqlReader)
+                                        RelSzVC = sqlWorker.GetValueSql("RelSKzVC", sqlReader)
+                                        MJ = sqlWorker.GetValueSql("MJ", sqlReader)
+                                        KcJedn = GetKcJedn(sqlWorker.GetValueSql("ProdejKc", sqlReader))
+                                        RelSzDPH = sqlWorker.GetValueSql("RelDPHp", sqlReader)
                                         ' The line total uses the quantity after
                                         ' Cisla.DejCisloVypocet has normalised it. The unit price
                                         ' comes unchanged from ProdejKc.
-                                        Kc = GetKc(sqlWorker.GetValueSql("ProdejKc", readerAvacio), c.DejCisloVypocet(Mnoz))
+                                        Kc = GetKc(sqlWorker.GetValueSql("ProdejKc", sqlReader), c.DejCisloVypocet(Mnoz))
                                         ' The VAT rate is chosen by the card's RelDPHp ("1" to
                                         ' "3"). Any other relation gives rate 0 and so no VAT
                                         ' amount.
-                                        KcDPH = GetKcDph(sqlWorker.GetValueSql("ProdejKc", readerAvacio),
+                                        KcDPH = GetKcDph(sqlWorker.GetValueSql("ProdejKc", sqlReader),
                                             GetSazbaDPH(RelSzDPH, dph1, dph2, dph3), c.DejCisloVypocet(Mnoz))
                                     End If
-                                    readerAvacio.Close()
+                                    sqlReader.Close()
                                     dejLog.SaveLog(logFile, "Přidání položky.")
                                     PSqlC.Parameters.Clear()
-                                    ' The target table name comes from Databaze and is built into
+                                    ' The target table name comes from Tabulka and is built into
                                     ' the statement text. All values go through parameters.
-                                    PSqlC.CommandText = "INSERT INTO [" & Databaze & "] (" &
+                                    PSqlC.CommandText = "INSERT INTO [" & Tabulka & "] (" &
                                         "[RefAg], [RefSKz], [RefSKz0], [SText], [Pozn], [Kod], [SKzVC], [Mnozstvi], [Prenes], [MJ], " &
                                         "[MJKoef], [KcJedn], [Sleva], [RelSzDPH], [Kc], [KcDPH], [DatCreate], [DatSave], [OrderFld]" &
                                         ") VALUES (" &
@@ -1393,7 +1393,7 @@ Public Class ExportDat
                                     AddParam(PSqlC, "@DatCreate", DatCreate)
                                     AddParam(PSqlC, "@DatSave", DatSave)
                                     AddParam(PSqlC, "@OrderFld", OrderFld)
-                                    avac = PSqlC.CommandText
+                                    prikaz = PSqlC.CommandText
                                     PSqlC.ExecuteNonQuery()
                                     ' RelSzDPH "0" adds to the base Kc0 only, with no VAT amount.
                                     ' "1" to "3" add both base and VAT to their rate bucket. Any
@@ -1419,7 +1419,7 @@ Public Class ExportDat
                                     ' scanned quantity. The following UPDATE then changes no row.
                                     PSqlC.CommandText = "SELECT [Servis] FROM [SKz] WHERE [ID] = @ID "
                                     AddParam(PSqlC, "@ID", pole1(4, r))
-                                    avac = PSqlC.CommandText
+                                    prikaz = PSqlC.CommandText
                                     Dim SklServ As String
                                     SklServ = PSqlC.ExecuteScalar()
                                     If IsNothing(SklServ) Then
@@ -1431,7 +1431,7 @@ Public Class ExportDat
                                     PSqlC.CommandText = "UPDATE [SKz] Set [Servis] = @Servis WHERE [ID] = @ID"
                                     AddParam(PSqlC, "@Servis", SklServ)
                                     AddParam(PSqlC, "@ID", pole1(4, r))
-                                    avac = PSqlC.CommandText
+                                    prikaz = PSqlC.CommandText
                                     PSqlC.ExecuteNonQuery()
 
                                     dejLog.SaveLog(logFile, "Úprava počtu rezervací - SKzBuf.")
@@ -1441,7 +1441,7 @@ Public Class ExportDat
                                     ' agree.
                                     PSqlC.CommandText = "SELECT [Servis] FROM [SKzBuf] WHERE [RefSKz] = @RefSKz "
                                     AddParam(PSqlC, "@RefSKz", pole1(4, r))
-                                    avac = PSqlC.CommandText
+                                    prikaz = PSqlC.CommandText
                                     Dim SklBuf As String
                                     SklBuf = PSqlC.ExecuteScalar()
                                     If IsNothing(SklBuf) Then
@@ -1454,7 +1454,7 @@ Public Class ExportDat
                                     PSqlC.CommandText = "UPDATE [SKzBuf] Set [Servis] = @Servis WHERE [RefSKz] = @RefSKz"
                                     AddParam(PSqlC, "@Servis", SklBuf)
                                     AddParam(PSqlC, "@RefSKz", pole1(4, r))
-                                    avac = PSqlC.CommandText
+                                    prikaz = PSqlC.CommandText
                                     PSqlC.ExecuteNonQuery()
 
                                     dejLog.SaveLog(logFile, "Úprava hlavičky a uložení kc a dph.")
@@ -1474,7 +1474,7 @@ Public Class ExportDat
                                         ' KcCelkem = 121. Kc0, kc2 and kc3 are left untouched.
                                         PSqlC.CommandText = "UPDATE [Serv] Set " & GetSetKc(Kc0, Kc1, KcDPH1, Kc2, KcDPH2, Kc3, KcDPH3) & " WHERE [ID] = @ID"
                                         AddParam(PSqlC, "@ID", idServ)
-                                        avac = PSqlC.CommandText
+                                        prikaz = PSqlC.CommandText
                                         PSqlC.ExecuteNonQuery()
                                     End If
 
@@ -1486,11 +1486,11 @@ Public Class ExportDat
                             ' accounting database after each file.
                             SqlClient.SqlConnection.ClearAllPools()
                         Catch expr As System.Exception
-                            dejLog.SaveLogChyba(logFile, expr.Message & "příkaz: " & avac)
+                            dejLog.SaveLogChyba(logFile, expr.Message & "příkaz: " & prikaz)
                             ' Service errors go straight to a message box and the log. They do not
-                            ' change ok1 or chtext, so the completion handler's final summary does
+                            ' change exportOk or chtext, so the completion handler's final summary does
                             ' not reflect them.
-                            messPJ.ShowIn("Chyba", "Nahlášena chyba: " & expr.Message & "příkaz: " & avac)
+                            messPJ.ShowIn("Chyba", "Nahlášena chyba: " & expr.Message & "příkaz: " & prikaz)
                         End Try
                     End If
                 Next
@@ -1651,7 +1651,7 @@ Public Class ExportDat
 
     ''' <summary>
     ''' Runs on the UI thread after the worker ends. The progress window is closed only when it was
-    ''' opened, under the same newFile check as in b.
+    ''' opened, under the same newFile check as in SpustExport.
     ''' </summary>
     Private Sub BGW1_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles BGW1.RunWorkerCompleted
         With Hlavni
@@ -1679,7 +1679,7 @@ Public Class ExportDat
             End If
             ' Success is reported only when no XML section failed. In newFile mode BNaslouchat is
             ' clicked instead of showing the message.
-            If ok1 Then
+            If exportOk Then
                 If .newFile Then
                     .BNaslouchat.PerformClick()
                 ElseIf Not (.ChBAutomat.Checked) Then
@@ -1694,7 +1694,7 @@ Public Class ExportDat
     ''' Starts the export. A non-empty chyba, or errors found by KontrolaNast.KontrNast, stop it
     ''' before anything is sent and re-enable the form.
     ''' </summary>
-    Public Sub b(ByRef chyba As String, ok As Boolean)
+    Public Sub SpustExport(ByRef chyba As String, ok As Boolean)
         Hlavni.Enabled = False
         Dim kP As New KontrolaNast
         If chyba.Equals(String.Empty) Then chyba = kP.KontrNast
@@ -1715,7 +1715,7 @@ Public Class ExportDat
                     dejLog.SaveLog(.LogFileName, "Odeslání dat do SW Pohoda.")
                     progress.ShowIn(ProgressBarStyle.Marquee, "Odeslání dat", "Odeslání dat do SW Pohoda.", "", "")
                 End If
-                Dim data As Object = Hlavni.LVData
+                Dim data As ListView = Hlavni.LVData
                 ' The list view is copied into a plain array on the UI thread, because the worker
                 ' must not touch controls. Rows are the second dimension.
                 Dim pole1(data.columns.count - 1, data.Items.Count - 1) As String

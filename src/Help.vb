@@ -4,7 +4,7 @@ Public Class Help
     ''' controls must already exist, and every control named below must stay on Hlavni or this
     ''' method stops compiling.
     ''' </summary>
-    Public Sub d()
+    Public Sub NastavNapovedu()
         With Hlavni
             ' Clearing first means a repeat call leaves only the texts set below, with no tooltips
             ' left over on other controls.

@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Xml.Serialization
-Imports System.Windows.Forms.VisualStyles.VisualStyleElement.Window
 
 Public Class Hlavni
 
@@ -166,8 +164,8 @@ Public Class Hlavni
         Else
             TBCenSkp.Enabled = False
         End If
-        Dim pom As New Help
-        pom.d()
+        Dim napoveda As New Help
+        napoveda.NastavNapovedu()
 
         ' In automatic mode the form stays disabled, and the matching completion handler closes it
         ' once its data are sent.
@@ -396,7 +394,7 @@ Public Class Hlavni
             messPJ.ShowIn("Chyba", "Nahlášená chyba: " & ex.Message)
         End Try
     End Sub
-    Private Sub PjButton1_Click_1(sender As Object, e As EventArgs) Handles BObnova.Click
+    Private Sub BObnova_Click(sender As Object, e As EventArgs) Handles BObnova.Click
         Dim rec As New RecoveryFile
         rec.Recovery()
     End Sub
@@ -409,7 +407,7 @@ Public Class Hlavni
             messPJ.ShowIn("Chyba", "Není zadána cesta k datům")
         End If
     End Sub
-    Private Sub BKonec_Click_3(sender As Object, e As EventArgs) Handles BKonec.Click
+    Private Sub BKonec_Click(sender As Object, e As EventArgs) Handles BKonec.Click
         dejLog.SaveLog(LogFileName, "Ukončeno tlačítkem konec.")
         Me.Close()
     End Sub
@@ -421,7 +419,7 @@ Public Class Hlavni
             Me.Enabled = False
             Dim export As New ExportDat
             Dim pom As String = ""
-            export.b(pom, True)
+            export.SpustExport(pom, True)
         Else
             dejLog.SaveLogChyba(LogFileName, KontrSql.KontrNastSql(False))
             messPJ.ShowIn("Chyba", KontrSql.KontrNastSql(False))
@@ -436,7 +434,7 @@ Public Class Hlavni
         Dim imp As New NactiData
         imp.Dej()
     End Sub
-    Private Sub PBKontrData_Click(sender As Object, e As EventArgs) Handles BKontrData.Click
+    Private Sub BKontrData_Click(sender As Object, e As EventArgs) Handles BKontrData.Click
         Me.Enabled = False
         Dim kontr As New KontrolaZasob
         kontr.KontrolaNactenychDat("", True, 1)
@@ -473,14 +471,14 @@ Public Class Hlavni
             If hl > -1 Then CBSklad.SelectedIndex = hl
         End If
     End Sub
-    Private Sub BSkladPrev_Click_1(sender As Object, e As EventArgs) Handles BSkladPrev.Click ' cil
+    Private Sub BSkladPrev_Click(sender As Object, e As EventArgs) Handles BSkladPrev.Click ' cil
         Me.Enabled = False
         sklVolano = 2
         dejLog.SaveLog(LogFileName, "Spuštěn číselník skladů - převodka.")
         ViewSklady.ShowIn(P2dSklad)
         dejLog.SaveLog(LogFileName, "Ukončen číselník skladů - převodka.")
     End Sub
-    Private Sub CBSkladPrev_KeyUp_1(sender As Object, e As KeyEventArgs) Handles CBSkladPrev.KeyUp
+    Private Sub CBSkladPrev_KeyUp(sender As Object, e As KeyEventArgs) Handles CBSkladPrev.KeyUp
         If e.KeyCode = Keys.Enter Then
             Dim hl As Integer = CBSkladPrev.FindString(CBSkladPrev.Text)
             CBSkladPrev.Text = ""
@@ -581,7 +579,7 @@ Public Class Hlavni
     ''' Fourth step of the chain. Servisy and their items are sent as separate files, and each is
     ''' sent only if it has rows.
     ''' </summary>
-    Private Sub LoadFile_dejData(ByVal result As Boolean, listServ As List(Of PJK.NactiServisy.RowServ), ByVal listServPol As List(Of PJK.NactiServisy.RowServPol), ByVal chyba As String) Handles NactiSrv.DejDataPol2
+    Private Sub NactiSrv_DejData(ByVal result As Boolean, listServ As List(Of PJK.NactiServisy.RowServ), ByVal listServPol As List(Of PJK.NactiServisy.RowServPol), ByVal chyba As String) Handles NactiSrv.DejDataPol2
         If chyba.Equals(String.Empty) Then
             If listServ.Count > 0 Then
                 dejLog.SaveLog(LogFileName, "Odeslání načtených hlaviček servisů do Dropboxu.")

@@ -13,8 +13,8 @@ Public Class KontrolaZasob
     Dim kontrXml As New KontrolaXml
     Dim dejLog As New DejLog
     Dim chtext As String = ""
-    Dim chtext1 As String = ""
-    Dim ok1 As Boolean = True
+    Dim chtextId As String = ""
+    Dim dotazOk As Boolean = True
 
     ''' <summary>
     ''' Returns column 7 only for "prevod" rows where it is not empty. Otherwise it returns an empty
@@ -80,14 +80,14 @@ Public Class KontrolaZasob
 
                         ' For "prevod" rows with a source warehouse in column 7, the filter uses
                         ' that warehouse. All other rows use the selected one.
-                        Dim sklZdj As Object = GetSklZdroj(r)
-                        Dim sklZburr As String
-                        If Not sklZdj.Equals(String.Empty) Then sklZburr = sklZdj Else sklZburr = sklad
+                        Dim sklZdj As String = GetSklZdroj(r)
+                        Dim sklDotaz As String
+                        If Not sklZdj.Equals(String.Empty) Then sklDotaz = sklZdj Else sklDotaz = sklad
 
                         If kontSklBool Then
                             writer.WriteStartElement("ftr", "store", Nothing)
                             writer.WriteStartElement("typ", "ids", Nothing)
-                            writer.WriteValue(sklZburr)
+                            writer.WriteValue(sklDotaz)
                             writer.WriteEndElement()
                             writer.WriteEndElement()
                         End If
@@ -123,13 +123,11 @@ Public Class KontrolaZasob
             If Not String.IsNullOrEmpty(chyba) Then
                 chtext += "Žádost o seznam zásob neproběhla správně: " & chyba
                 dejLog.SaveLogChyba(LogFileName, chyba)
-                ok1 = False
+                dotazOk = False
             End If
 
             Dim doc As New XmlDocument
             Dim xmlData As New XmlData
-            Dim FileWork As New FileWork
-            Dim kontrolaXml As New KontrolaXml
 
             Dim listZas As New List(Of RadekIdSkl)
             dejLog.SaveLog(LogFileName, "Zahájeno zpracování načtených dat.")
@@ -168,9 +166,9 @@ Public Class KontrolaZasob
             ' have one, otherwise the selected warehouse.
             For i = 0 To p2d.Count - 1
                 Dim sklZdj As String = GetSklZdroj(p2d(i))
-                Dim sklZburr As String
-                If Not sklZdj.Equals(String.Empty) Then sklZburr = sklZdj Else sklZburr = sklad
-                GetRowSkl(p2d, listZas, i, sklZburr, kontSklBool)
+                Dim sklDotaz As String
+                If Not sklZdj.Equals(String.Empty) Then sklDotaz = sklZdj Else sklDotaz = sklad
+                GetRowSkl(p2d, listZas, i, sklDotaz, kontSklBool)
             Next
 
             Dim vse As Boolean = True
@@ -188,7 +186,7 @@ Public Class KontrolaZasob
             ' here because the cards are created afterwards.
             If vse = False And kontrSkl = False Then
                 dejLog.SaveLogChyba(LogFileName, "Pro některé EAN nebyly nalezeny id kódy.")
-                chtext1 = "Pro některé EAN nebyly nalezeny id kódy"
+                chtextId = "Pro některé EAN nebyly nalezeny id kódy"
             End If
 
         End If
@@ -205,7 +203,7 @@ Public Class KontrolaZasob
     ''' </summary>
     Private Sub GetRowSkl(ByRef pole2D As Object, listZas As List(Of RadekIdSkl), cisRow As Integer, sklad As String, kontrSkl As Boolean)
         For Each rad As RadekIdSkl In listZas
-            Dim sklda As Boolean = True
+            Dim skladShoda As Boolean = True
 
             Dim skDoc = rad.sklad
             ' Only the part before the first "/" is compared with the warehouse. For example,
@@ -213,9 +211,9 @@ Public Class KontrolaZasob
             If skDoc.Contains("/") Then skDoc = skDoc.Split("/")(0)
 
             ' With the warehouse check off, a record from any warehouse can match.
-            If kontrSkl Then sklda = sklad.ToString = skDoc
+            If kontrSkl Then skladShoda = sklad.ToString = skDoc
 
-            If pole2D(cisRow)(1).ToString.ToUpper = rad.ean.ToUpper And sklda Then
+            If pole2D(cisRow)(1).ToString.ToUpper = rad.ean.ToUpper And skladShoda Then
                 pole2D(cisRow)(3) = rad.kod
                 pole2D(cisRow)(4) = rad.id
                 pole2D(cisRow)(5) = rad.name
@@ -257,8 +255,7 @@ Public Class KontrolaZasob
                 progress.Hide()
             End If
 
-            Dim listZas As New List(Of NactiZasoby.DataZasoby)
-            listZas = GetZas()
+            Dim listZas As List(Of NactiZasoby.DataZasoby) = GetZas()
 
             ' Overwrites chtext, so any request error text set in DoWork is no longer shown past
             ' this point.
@@ -280,9 +277,9 @@ Public Class KontrolaZasob
                         dejLog.SaveLogChyba(.LogFileName, chtext)
                         messPJ.ShowIn("Chyba", chtext)
                     Else
-                        If Not String.IsNullOrEmpty(chtext1) Then
-                            dejLog.SaveLogChyba(.LogFileName, chtext1)
-                            messPJ.ShowIn("Chyba", chtext1)
+                        If Not String.IsNullOrEmpty(chtextId) Then
+                            dejLog.SaveLogChyba(.LogFileName, chtextId)
+                            messPJ.ShowIn("Chyba", chtextId)
                         Else
                             ' In automatic mode a clean result starts the export instead of
                             ' showing a message. The form stays disabled.
@@ -292,7 +289,7 @@ Public Class KontrolaZasob
                             Else
                                 .Enabled = False
                                 Dim expDat As New ExportDat
-                                expDat.b(chtext, ok1)
+                                expDat.SpustExport(chtext, dotazOk)
                             End If
                         End If
                     End If
@@ -368,9 +365,8 @@ Public Class KontrolaZasob
                 If Hlavni.ChBAutomat.Checked Then chtext = ""
 
                 ' The array has 11 slots, but only 0 to 6 are filled.
-                Dim arg(10), p2d, rowPoh, bol, kolo1, sklad, kontrSkl, logFileName As Object
-                p2d = Getp2d() : rowPoh = .RowPoh : bol = .ChBZalozKarty.Checked : kolo1 = kolo : sklad = .CBSklad.Text : kontrSkl = .ChBKontrSkl.Checked : logFileName = .LogFileName
-                arg(0) = p2d : arg(1) = rowPoh : arg(2) = bol : arg(3) = kolo1 : arg(4) = sklad : arg(5) = kontrSkl : arg(6) = logFileName
+                Dim arg(10) As Object
+                arg(0) = Getp2d() : arg(1) = .RowPoh : arg(2) = .ChBZalozKarty.Checked : arg(3) = kolo : arg(4) = .CBSklad.Text : arg(5) = .ChBKontrSkl.Checked : arg(6) = .LogFileName
                 BGW1.RunWorkerAsync(arg)
             Else
                 dejLog.SaveLogChyba(.LogFileName, chyba)
@@ -386,7 +382,7 @@ Public Class KontrolaZasob
     ''' the row type, 1 the EAN, 3 the code, 4 the ID, 5 the name and 7 the source warehouse.
     ''' </summary>
     Private Function Getp2d()
-        Dim LVData As Object = Hlavni.LVData
+        Dim LVData As ListView = Hlavni.LVData
         Dim p2D As New List(Of String())
         For i = 0 To LVData.Items.Count - 1
             p2D.Add(New String() {LVData.items(i).Subitems(0).text, LVData.items(i).Subitems(1).text, LVData.items(i).Subitems(2).text, LVData.items(i).Subitems(3).text,

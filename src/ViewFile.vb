@@ -90,33 +90,33 @@ Public Class ViewFile
             poz.Add("")
         End If
 
-        Dim dat As String = ""
+        Dim zarizeni As String = ""
         ' If several segments carry the same marker, the last one wins.
         For i As Integer = 0 To nfSplited.Length - 1 Step 1
             If nfSplited(i).StartsWith("#") Then
-                dat = nfSplited(i).Substring(1)
+                zarizeni = nfSplited(i).Substring(1)
             End If
         Next
 
-        poz.Add(dat)
+        poz.Add(zarizeni)
 
-        Dim dev As String = ""
+        Dim iden As String = ""
         For i As Integer = 0 To nfSplited.Length - 1 Step 1
             If nfSplited(i).StartsWith("$") Then
-                dev = nfSplited(i).Substring(1)
+                iden = nfSplited(i).Substring(1)
             End If
         Next
 
-        poz.Add(dev)
+        poz.Add(iden)
 
-        Dim dete As String = ""
+        Dim uzivatel As String = ""
         For i As Integer = 0 To nfSplited.Length - 1 Step 1
             If nfSplited(i).StartsWith("%") Then
-                dete = nfSplited(i).Substring(1)
+                uzivatel = nfSplited(i).Substring(1)
             End If
         Next
 
-        poz.Add(dete)
+        poz.Add(uzivatel)
 
         ' Split always returns at least one element, so the full name is always added.
         If nfSplited.Length > 0 Then
