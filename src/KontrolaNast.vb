@@ -12,8 +12,6 @@ Public Class KontrolaNast
     ''' False.
     ''' </summary>
     Private Function KontrolaDokladu() As Boolean()
-        Dim i As Object
-        Dim j As Object
         Dim aVysled(5) As Boolean
         aVysled(0) = False
         aVysled(1) = False
@@ -21,7 +19,7 @@ Public Class KontrolaNast
         aVysled(3) = False
         aVysled(4) = False
         aVysled(5) = False
-        Dim tableData As Object = Hlavni.LVData
+        Dim tableData As ListView = Hlavni.LVData
         Dim arrHodnoty(tableData.columns.count - 1, tableData.Items.Count - 1) As String
         Try
             For i = 0 To tableData.Items.Count - 1

@@ -26,9 +26,9 @@ Public Class ListViewColumnSorter
     ''' <summary>
     ''' Konstruktor. Nastaví řazený sloupec a řazení vypne
     ''' </summary>
-    Public Sub New(num As Integer)
+    Public Sub New(column As Integer)
         ' Inicializace sloupce
-        ColumnToSort = num
+        ColumnToSort = column
 
         ' Inicializace bez řazení
         OrderOfSort = SortOrder.None
@@ -55,7 +55,7 @@ Public Class ListViewColumnSorter
         If ColumnToSort = 0 AndAlso IsNumeric(listviewX.SubItems(0).Text) AndAlso IsNumeric(listviewY.SubItems(0).Text) Then
             ' Column 0 is compared as whole numbers when both texts are numbers, so "9" sorts
             ' before "10"; other texts, such as dates, are compared as text.
-            compareResult = ObjectCompare.Compare(CType((CInt(listviewX.SubItems(ColumnToSort).Text)), Integer), CType((CInt(listviewY.SubItems(ColumnToSort).Text)), Integer))
+            compareResult = ObjectCompare.Compare(CInt(listviewX.SubItems(ColumnToSort).Text), CInt(listviewY.SubItems(ColumnToSort).Text))
         Else
             compareResult = ObjectCompare.Compare(listviewX.SubItems(ColumnToSort).Text, listviewY.SubItems(ColumnToSort).Text)
         End If

@@ -1,5 +1,3 @@
-Imports System.Security.Permissions
-Imports System.Windows.Forms.ListViewItem
 Imports PJK
 
 ''' <summary>
@@ -19,9 +17,7 @@ Public Class NactiData
     Public Function DejSpecFile(path As String, subStr As String) As List(Of String)
         Dim spFile As List(Of String) = New List(Of String)
         For i = 0 To System.IO.Directory.GetFiles(path).Count - 1
-            Dim x = System.IO.Directory.GetFiles(path).GetValue(i)
-            Dim x1 As String = CStr(x)
-            Dim name As String = IO.Path.GetFileName(x1)
+            Dim name As String = IO.Path.GetFileName(System.IO.Directory.GetFiles(path)(i))
             If name.ToLower.Contains(subStr) Then spFile.Add(name)
         Next
         Return spFile
@@ -29,14 +25,12 @@ Public Class NactiData
     'Přesouvá soubor, podle systému a podadresáře
     Private Function PrenesSoubor(folderKam As String, folderOdkud As String, poradi As Integer, selFile As String) As Boolean
         PrenesSoubor = False
-        Dim x = System.IO.Directory.GetFiles(folderOdkud).GetValue(poradi)
-        Dim nazev As String = CStr(x)
-        nazev = IO.Path.GetFileName(nazev)
+        Dim nazev As String = IO.Path.GetFileName(System.IO.Directory.GetFiles(folderOdkud)(poradi))
         If selFile = nazev Or selFile = "vse" Then
 
             If nazev.ToLower.Contains(".dat") Then
                 dejLog.SaveLog(Hlavni.LogFileName, "Přenos souboru " & selFile & " z " & folderOdkud & " do " & folderKam)
-                Dim odkud As String = CStr(System.IO.Directory.GetFiles(folderOdkud).GetValue(poradi))
+                Dim odkud As String = System.IO.Directory.GetFiles(folderOdkud)(poradi)
                 ' folderKam needs no trailing separator: a source named "a.dat" becomes
                 ' folderKam & "/a.dat".
                 Dim kam As String = folderKam & "/" & IO.Path.GetFileName(odkud)
@@ -70,8 +64,7 @@ Public Class NactiData
                     If pathImportExists Then
                         Dim celek = System.IO.Directory.GetFiles(pathImport).Count
                         Dim i As Integer = 0
-                        Dim spFile As List(Of String) = New List(Of String)
-                        spFile = DejSpecFile(pathImport, ".dat")
+                        Dim spFile As List(Of String) = DejSpecFile(pathImport, ".dat")
                         If pathDataExists Then
                             If spFile.Count > 0 Then
                                 If .ChBZpracZarPostupne.Checked Then
@@ -176,7 +169,6 @@ Public Class NactiData
             Dim doArchivu As String = IO.Directory.GetCurrentDirectory & "/Import/Archiv/" & fi.Name
 
             Dim radky(2) As String
-            Dim i As Integer = 0
             Dim itm As ListViewItem
             With Hlavni
                 If fi.Extension.ToLower = ".dat" Then
@@ -204,7 +196,6 @@ Public Class NactiData
                                 chyba = "Některý řádek načítaných dat má nesprávný tvar." & vbCrLf & "Počet položek oddělených ';' není 6 - 8."
                                 ok = False
                             End If
-                            i = i + 1
                         Loop
                     End Using
                 End If
@@ -215,7 +206,6 @@ Public Class NactiData
                         ' The stamp is fourteen digits: a four-digit year, then two-digit month,
                         ' day, hour, minute and second, so archive names sort by time.
                         Dim dati_sys = CStr(DateTime.Now.Year) & DateTime.Now.Month.ToString("D2") & DateTime.Now.Day.ToString("D2") & DateTime.Now.Hour.ToString("D2") & DateTime.Now.Minute.ToString("D2") & DateTime.Now.Second.ToString("D2")
-                        Dim path = archiv.Substring(0, archiv.LastIndexOf("\") + 1)
                         Dim fname = IO.Path.GetFileName(archiv)
                         doArchivu = doArchivu.Substring(0, doArchivu.LastIndexOf("/") + 1) + dati_sys + "_" + fname
                         ' If the move fails, the error is logged with the path and the file stays

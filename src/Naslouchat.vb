@@ -27,8 +27,7 @@ Public Class Naslouchat
         If pathData <> "" Then
             Try
                 For i As Integer = 0 To Directory.GetFiles(pathData).Count - 1
-                    Dim fil As String = Directory.GetFiles(pathData).GetValue(i)
-                    fil = Path.GetFileName(fil)
+                    Dim fil As String = Path.GetFileName(Directory.GetFiles(pathData)(i))
                     If fil.ToLower.Contains(".dat") Then
                         newFile = True
                         dejLog.SaveLog(logFileName, "Nalezen sobor: " + fil + " - bude zpracován")
@@ -87,8 +86,6 @@ Public Class Naslouchat
         miniClose = False
 
         With Hlavni
-            Dim newFil As Boolean = .newFile
-            Dim newPoz As Boolean = .newPozadavek
             logFileName = .LogFileName
 
             ' Settings are saved only when monitoring first starts. On a return after processing,
@@ -124,7 +121,7 @@ Public Class Naslouchat
             .WindowState = FormWindowState.Minimized
             .Visible = False
             Dim arguments(1) As Object
-            Dim pathData As String = GetPatData()
+            Dim pathData As String = GetPathData()
             arguments(0) = pathData
             BGW1.RunWorkerAsync(arguments)
         End With
@@ -136,9 +133,8 @@ Public Class Naslouchat
     ''' becomes "X\DB\Data". An empty text box gives "", which turns off scanning and request
     ''' handling.
     ''' </summary>
-    Private Function GetPatData() As String
-        Dim pathData As String = ""
-        pathData = Hlavni.TBDBPath.Text
+    Private Function GetPathData() As String
+        Dim pathData As String = Hlavni.TBDBPath.Text
         If pathData.Length > 0 Then
             If Not pathData.EndsWith("Data", StringComparison.Ordinal) Then pathData += "/Data"
         End If
@@ -220,11 +216,10 @@ Public Class Naslouchat
 
             dejLog.SaveLog(logFileName, "Nastavení parametrů dle požadavku.")
 
-            Dim pathData As String = GetPatData()
+            Dim pathData As String = GetPathData()
             If pathData.Length > 0 Then
                 For Each fil In Directory.GetFiles(pathData)
-                    Dim pomfil As String = fil
-                    pomfil = Path.GetFileName(pomfil)
+                    Dim pomfil As String = Path.GetFileName(fil)
                     If pomfil.ToLower.Contains(".poz") Then
                         If pomfil.ToLower.Contains("_zasoby.poz") And Not .ChBZasoby.Checked Then
                             .ChBZasoby.Checked = True

@@ -35,9 +35,7 @@ Public Class RecoveryFile
                 ' Only an archive file whose bare name equals the chosen name is copied; if none
                 ' matches, nothing is copied and no message is shown.
                 For i As Integer = 0 To IO.Directory.GetFiles(imArchiv).Count - 1 Step 1
-                    Dim fileName As String = CStr(IO.Directory.GetFiles(imArchiv).GetValue(i))
-                    fileName = IO.Path.GetFileName(fileName)
-                    Dim fileSel As String = .selFile
+                    Dim fileName As String = IO.Path.GetFileName(IO.Directory.GetFiles(imArchiv)(i))
 
                     If fileName = .selFile Then
                         Dim newFileName As String = .selFile
@@ -71,12 +69,12 @@ Public Class RecoveryFile
                 Next i
             End If
 
-            My.Forms.Hlavni.selFile = ""
+            .selFile = ""
 
             dejLog.SaveLog(.LogFileName, "Dokončena obnova dat.")
 
-            My.Forms.Hlavni.Enabled = True
-            My.Forms.Hlavni.Activate()
+            .Enabled = True
+            .Activate()
 
         End With
     End Sub
