@@ -25,6 +25,15 @@ Public Class KontrolaZasob
     End Function
 
     ''' <summary>
+    ''' The warehouse a row is requested and matched in: for "prevod" rows with a source warehouse
+    ''' in column 7 that warehouse, for all other rows the selected one.
+    ''' </summary>
+    Private Function GetSklDotaz(row As String(), sklad As String) As String
+        Dim sklZdj As String = GetSklZdroj(row)
+        If Not sklZdj.Equals(String.Empty) Then Return sklZdj Else Return sklad
+    End Function
+
+    ''' <summary>
     ''' Argument layout: 0 rows, 1 connection settings, 2 card-creation checkbox, 3 round number, 4
     ''' selected warehouse, 5 warehouse-check checkbox, 6 log file. RunWorkerCompleted reads the
     ''' same indexes back from e.Result.
@@ -78,16 +87,10 @@ Public Class KontrolaZasob
                         writer.WriteValue(r.GetValue(1))
                         writer.WriteEndElement()
 
-                        ' For "prevod" rows with a source warehouse in column 7, the filter uses
-                        ' that warehouse. All other rows use the selected one.
-                        Dim sklZdj As String = GetSklZdroj(r)
-                        Dim sklDotaz As String
-                        If Not sklZdj.Equals(String.Empty) Then sklDotaz = sklZdj Else sklDotaz = sklad
-
                         If kontSklBool Then
                             writer.WriteStartElement("ftr", "store", Nothing)
                             writer.WriteStartElement("typ", "ids", Nothing)
-                            writer.WriteValue(sklDotaz)
+                            writer.WriteValue(GetSklDotaz(r, sklad))
                             writer.WriteEndElement()
                             writer.WriteEndElement()
                         End If
@@ -162,13 +165,9 @@ Public Class KontrolaZasob
                 End If
             End If
 
-            ' Matching takes the same warehouse as the request: column 7 for "prevod" rows that
-            ' have one, otherwise the selected warehouse.
+            ' Matching takes the same warehouse as the request.
             For i = 0 To p2d.Count - 1
-                Dim sklZdj As String = GetSklZdroj(p2d(i))
-                Dim sklDotaz As String
-                If Not sklZdj.Equals(String.Empty) Then sklDotaz = sklZdj Else sklDotaz = sklad
-                GetRowSkl(p2d, listZas, i, sklDotaz, kontSklBool)
+                GetRowSkl(p2d, listZas, i, GetSklDotaz(p2d(i), sklad), kontSklBool)
             Next
 
             Dim vse As Boolean = True
